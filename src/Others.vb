@@ -88,6 +88,18 @@ Module Others
     Public Const ERROR_CRC As Byte = 3
     Public Const ERROR_TimeOut As Byte = 4
 
+    '   スレーブへの要求ファンクションコード
+    Public Enum SlaveFuncCode As Byte
+        Func03 = FUNCTION_CODE_03
+    End Enum
+
+    '   MessageOutPut の出力区分
+    Public Enum E_MessageFlag
+        MessageLogFile = 1          'ログのみ
+        ErroeMessageLogFile = 2     'ログとエラー表示
+        ErrorMessageStop = 3        'ログとエラー表示（処理中止）
+    End Enum
+
     '   アセンブリ情報
     Public CONSTVER As String = CONSTVER1
     '   プロシージャー内では、CONST宣言は使用できない

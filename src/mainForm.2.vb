@@ -31,7 +31,7 @@ Partial Public Class mainForm
     Private Sub InitGroupTreeView(ByVal mLanguage As String)
         Dim mXmlPath As String = ""
 
-        mXmlPath = My.Application.Info.DirectoryPath & "\" & mLanguage & "\\Group.XML"
+        mXmlPath = Path.Combine(My.Application.Info.DirectoryPath, mLanguage, "Group.XML")
         Dim xmlDoc As XmlDocument
         xmlDoc = New XmlDocument
         ' External entities and DTDs are not resolved while loading Group.XML.
@@ -401,7 +401,7 @@ Partial Public Class mainForm
         Dim msg As String = ""
 
         Try
-            mGridPath = My.Application.Info.DirectoryPath & "\" & mLanguages & "\\ParameterData.XML"
+            mGridPath = Path.Combine(My.Application.Info.DirectoryPath, mLanguages, "ParameterData.XML")
             If File.Exists(mGridPath) Then
                 langDataSet.ReadXml(mGridPath, XmlReadMode.InferSchema)
                 langDT = langDataSet.Tables(0)

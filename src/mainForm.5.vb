@@ -810,10 +810,10 @@ Partial Public Class mainForm
 
         Dim tFilePath As String = My.Application.Info.DirectoryPath
         Try
-            ' In VB "\\" is two literal backslashes, not an escape sequence. The language folder
-            ' comes from My.Settings.Language, and a missing Help.htm is reported through
+            ' Path.Combine joins with the separator of the system. The language folder comes
+            ' from My.Settings.Language, and a missing Help.htm is reported through
             ' MessageOutPut.
-            Process.Start(tFilePath + "\\" + My.Settings.Language + "\\" + "Help.htm")
+            Process.Start(IO.Path.Combine(tFilePath, My.Settings.Language, "Help.htm"))
         Catch ex As Exception
             MessageOutPut(ex.Message, 3)
         End Try

@@ -45,9 +45,10 @@ Namespace My
         Private Sub SetXMLFileName(ByVal mLanguages As String)
             Try
                 ' The path is relative and is resolved against the current working directory,
-                ' under a folder named by the language setting.
-                m_xmlMessagesFileName = "" & mLanguages & "\\Messages.XML"
-                m_xmlItemsFileName = "" & mLanguages & "\\Itemes.XML"
+                ' under a folder named by the language setting; Path.Combine puts the separator of
+                ' the system in between.
+                m_xmlMessagesFileName = IO.Path.Combine(mLanguages, "Messages.XML")
+                m_xmlItemsFileName = IO.Path.Combine(mLanguages, "Itemes.XML")
 
             Catch ex As Exception
                 MessageOutPut(ex.Message, 3)

@@ -1,0 +1,29 @@
+Imports System.Collections.ObjectModel
+Imports System.Reflection
+Imports Microsoft.VisualBasic.ApplicationServices
+
+' J1: the program's start-up as My.MyApplication runs it.
+Public Class StartupTests
+
+    <Fact>
+    Public Sub StartupLoadsTheLanguageTextsAndTheModeDialogShowsThem()
+        Dim app As New PXELoader.My.MyApplication()
+        ' OnStartup raises the Startup event that MyApplication_Startup handles.
+        Dim onStartup As MethodInfo = GetType(WindowsFormsApplicationBase).GetMethod("OnStartup", BindingFlags.Instance Or BindingFlags.NonPublic)
+        onStartup.Invoke(app, New Object() {New StartupEventArgs(New ReadOnlyCollection(Of String)(New String() {}))})
+
+        Assert.Equal("English", PXELoader.Others.m_Language)
+        Assert.Equal("Mode Select", PXELoader.Others.GetXMLMessage("ModeSelectFormTitle"))
+        Assert.StartsWith("PXE Loader Version 1.0", PXELoader.Others.CONSTVER)
+
+        Using dialog As New PXELoader.ModeSelectForm()
+            dialog.Show()
+            Assert.Equal("Mode Select", dialog.Text)
+            Assert.Equal("Edit the parameters on the PC", dialog.ModeSelectRadioButton1.Text)
+            Assert.Equal("Read the parameters from the controller (PXE->PC)", dialog.ModeSelectRadioButton2.Text)
+            Assert.True(dialog.ModeSelectRadioButton1.Checked)
+            dialog.Close()
+        End Using
+    End Sub
+
+End Class
