@@ -25,12 +25,12 @@ Friend Class GroupTreeView
                     ' The match is case-sensitive. Each Group needs both a Name and an ID
                     ' attribute, or reading Value throws.
                     If (xn.Name.Equals("Group")) Then
-                        tn = New TreeNode(xn.Attributes.Item("Name").Value)
-                        tn.Name = xn.Attributes.Item("Name").Value
-                        tn.ToolTipText = xn.Attributes.Item("Name").Value
+                        tn = New TreeNode(xn.Attributes.ItemOf("Name").Value)
+                        tn.Name = xn.Attributes.ItemOf("Name").Value
+                        tn.ToolTipText = xn.Attributes.ItemOf("Name").Value
                         ' The group ID is kept in Tag as a string. The name is used for Text, Name
                         ' and ToolTipText, so names need not be unique.
-                        tn.Tag = xn.Attributes.Item("ID").Value
+                        tn.Tag = xn.Attributes.ItemOf("ID").Value
                         inTreeNode.Nodes.Add(tn)
                         ' Recursion depth follows the XML nesting depth.
                         AddGroup(xn, tn)
@@ -57,10 +57,10 @@ Friend Class GroupTreeView
                             Dim tn As TreeNode
                             Dim xn As XmlNode = xmlDoc.DocumentElement.ChildNodes.Item(i)
                             If (xn.Name.Equals("Group")) Then
-                                tn = New TreeNode(xn.Attributes.Item("Name").Value)
-                                tn.Name = xn.Attributes.Item("Name").Value
-                                tn.ToolTipText = xn.Attributes.Item("Name").Value
-                                tn.Tag = xn.Attributes.Item("ID").Value
+                                tn = New TreeNode(xn.Attributes.ItemOf("Name").Value)
+                                tn.Name = xn.Attributes.ItemOf("Name").Value
+                                tn.ToolTipText = xn.Attributes.ItemOf("Name").Value
+                                tn.Tag = xn.Attributes.ItemOf("ID").Value
                                 Me.Nodes.Add(tn)
 
                                 AddGroup(xn, tn)

@@ -145,6 +145,10 @@ Partial Public Class mainForm
         Dim mFlag As Boolean
         Dim mComboboxCell As DataGridViewComboBoxCell
         Dim mIndex As Integer
+        ' Mono's EndEdit raises CellValidating again from inside this handler; that inner call is
+        ' skipped.
+        Static inEndEdit As Boolean
+        If inEndEdit Then Exit Sub
 
         'データをチェック中
         m_DataCheckFlag = False
@@ -158,7 +162,9 @@ Partial Public Class mainForm
             End If
 
             ' 変更前の値なら無視
-            If Not mCDGV.IsCurrentCellDirty Then
+            ' Mono's DataGridView never sets IsCurrentCellDirty, so an edited text that differs
+            ' from the cell's own also counts as a change.
+            If Not mCDGV.IsCurrentCellDirty AndAlso e.FormattedValue = mCDGV.Rows(e.RowIndex).Cells(e.ColumnIndex).FormattedValue Then
                 Exit Sub
             End If
 
@@ -227,11 +233,11 @@ Partial Public Class mainForm
                         mFlag = False
                     End Try
                     ' The entered Pvb must stay below the stored PvF value, and PvF must stay
-                    ' above Pvb.
-                    If m_tParameter.AbbrName.Equals("Pvb") AndAlso (m_tParameter.Value >= m_tParameter.Pvf) Then
+                    ' above Pvb; both are compared as raw values.
+                    If m_tParameter.AbbrName.Equals("Pvb") AndAlso (m_tParameter.PCValue >= m_tParameter.Pvf) Then
                         mFlag = False
                     End If
-                    If m_tParameter.AbbrName.Equals("PvF") AndAlso (m_tParameter.Value <= m_tParameter.Pvb) Then
+                    If m_tParameter.AbbrName.Equals("PvF") AndAlso (m_tParameter.PCValue <= m_tParameter.Pvb) Then
                         mFlag = False
                     End If
                     If m_tParameter.AbbrName.Equals("(SV)") AndAlso CompareSVByMinMax(CStr(mCDGV.CurrentCell.EditedFormattedValue)) = True Then
@@ -250,9 +256,14 @@ Partial Public Class mainForm
                     m_tParameter.FormulaToValue()
                     ' EndEdit commits the cell before PCValue and the formatted Value are written.
                     ' The typed text is then replaced by the formatted form.
-                    mCDGV.EndEdit()
+                    inEndEdit = True : mCDGV.EndEdit() : inEndEdit = False
                     mCDGV.Rows(e.RowIndex).Cells("PCValue").Value = m_tParameter.PCValue
                     mCDGV.Rows(e.RowIndex).Cells("Value").Value = m_tParameter.FormatValue
+                    ' Mono writes the edited text into the cell after this event, so the formatted
+                    ' value is written again once the event is over.
+                    Dim mCell As DataGridViewCell = mCDGV.Rows(e.RowIndex).Cells("Value")
+                    Dim mFormatted As String = m_tParameter.FormatValue
+                    mCDGV.BeginInvoke(New MethodInvoker(Sub() mCell.Value = mFormatted))
                     '初期値とは違う場合、色を変わる
                     If mCDGV.Rows(e.RowIndex).Cells("Value").Value = mCDGV.Rows(e.RowIndex).Cells("InitValue").Value Then
                         mCDGV.Rows(e.RowIndex).Cells("Value").Style.ForeColor = m_CharColor(1)
@@ -266,7 +277,7 @@ Partial Public Class mainForm
                         Call CheckSVByMinMax()
                     End If
                 Else '属性はComboBoxです
-                    mCDGV.EndEdit()
+                    inEndEdit = True : mCDGV.EndEdit() : inEndEdit = False
                     'ComboBoxCellなら
                     If TypeOf mCDGV.CurrentCell Is DataGridViewComboBoxCell Then
                         mComboboxCell = DirectCast(mCDGV.CurrentCell, DataGridViewComboBoxCell)

@@ -136,6 +136,7 @@ Partial Public Class mainForm
                 With DataGridView1.Rows(tAlarmRowIndex(1)).Cells
                     .Item("Min").Value = m_tParameter.Min
                     .Item("Max").Value = m_tParameter.Max
+                    .Item("Formula").Value = m_tParameter.Formula
                 End With
 
             Case 18, 22, 26, 30
