@@ -24,10 +24,6 @@ Partial Public Class mainForm
                     .Item("AbbrName").Value = m_dataTable.Rows(mRow).Item("AbbrName")
                     .Item("Name").ValueType = Type.GetType("System.String")
                     .Item("Name").Value = m_dataTable.Rows(mRow).Item("Name")
-                    .Item("Discription").ValueType = Type.GetType("System.String")
-                    .Item("Discription").Value = m_dataTable.Rows(mRow).Item("Discription")
-                    .Item("Range").ValueType = Type.GetType("System.String")
-                    .Item("Range").Value = m_dataTable.Rows(mRow).Item("Range")
                     'Cellの中の属性がComboBoxの場合
                     If Not CStr(m_dataTable.Rows(mRow).Item("AttrString").ToString).Equals("") Then
                         mComboBoxCell = New DataGridViewComboBoxCell
@@ -53,6 +49,12 @@ Partial Public Class mainForm
                     .Item("Value").ValueType = Type.GetType("System.String")
                     .Item("Unit").ValueType = Type.GetType("System.String")
                     .Item("Unit").Value = m_dataTable.Rows(mRow).Item("Unit")
+                    ' Set after the Value cell is replaced: Mono inserts the combo cell there and
+                    ' shifts the cells to its right.
+                    .Item("Discription").ValueType = Type.GetType("System.String")
+                    .Item("Discription").Value = m_dataTable.Rows(mRow).Item("Discription")
+                    .Item("Range").ValueType = Type.GetType("System.String")
+                    .Item("Range").Value = m_dataTable.Rows(mRow).Item("Range")
                     .Item("PCValue").ValueType = Type.GetType("System.int32")
                     .Item("PCValue").Value = m_dataTable.Rows(mRow).Item("PCValue")
                     .Item("Block").ValueType = Type.GetType("System.int32")

@@ -762,8 +762,9 @@ Partial Public Class mainForm
             If Not IsNothing(DataGridView1.Columns("Discription")) Then
                 With DataGridView1.Columns("Discription")
                     .Visible = False
-                    ' The stored width is kept and restored when the column is shown again.
-                    .Width = 0
+                    ' The stored width is kept and restored when the column is shown again. The
+                    ' smallest width a column takes is its MinimumWidth (Mono refuses less).
+                    .Width = .MinimumWidth
                 End With
             End If
 

@@ -135,6 +135,13 @@ Partial Public Class mainForm
             Me.Height = My.Settings.formH
         End If
 
+        '   status labels Read (the designer texts stay until a close has saved them)
+        If My.Settings.PILCToolStripStatusLabel <> "" Then
+            PILCToolStripStatusLabel.Text = My.Settings.PILCToolStripStatusLabel
+            SerNoToolStripStatusLabel.Text = My.Settings.SerNoToolStripStatusLabel
+            VerToolStripStatusLabel.Text = My.Settings.VerToolStripStatusLabel
+        End If
+
     End Sub
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -21,6 +21,7 @@ Public Class GridTests
         Assert.Equal(34, grid.RowCount)
         Assert.Equal("Set value", CellText(form, "(SV)", "Name"))
         Assert.Equal("K (0-400)", CellText(form, "PvT"))
+        Assert.Equal("Sensor connected to the input; sets the input range.", CellText(form, "PvT", "Discription"))
         Assert.Equal("0～400°C", CellText(form, "(SV)", "Range"))
         Assert.Equal("File", form.FileToolStripMenuItem.Text)
         Assert.Equal("Parameter", grid.Columns("Name").HeaderText)

@@ -1,5 +1,6 @@
 Imports System.Collections
 Imports System.Collections.ObjectModel
+Imports System.Linq
 Imports System.Reflection
 Imports Microsoft.VisualBasic.ApplicationServices
 
@@ -8,16 +9,28 @@ Imports Microsoft.VisualBasic.ApplicationServices
 
 ''' <summary>
 ''' Starts the program the way My.MyApplication does, opens its forms, reaches their private members
-''' and answers the message boxes they raise.
+''' and answers the dialogs they show.
 ''' </summary>
 Friend Module Harness
 
     Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
 
+    ' The column widths a new process starts with.
+    Private ReadOnly StartColumnWidths As Double() = CType(PXELoader.Others.gridColumnWidth.Clone(), Double())
+
     ''' <summary>Runs the start-up (settings, language texts) through the Startup event.</summary>
-    Friend Function StartProgram() As PXELoader.My.MyApplication
-        PXELoader.My.MySettings.Default.Reset()
+    Friend Function StartProgram(Optional ByVal freshSettings As Boolean = True) As PXELoader.My.MyApplication
+        If freshSettings Then
+            ' Every setting back to its default (Mono's Reset keeps the saved values).
+            Dim settings As PXELoader.My.MySettings = PXELoader.My.MySettings.Default
+            For Each setting As Configuration.SettingsProperty In settings.Properties
+                settings(setting.Name) = ComponentModel.TypeDescriptor.GetConverter(setting.PropertyType).ConvertFromInvariantString(CStr(setting.DefaultValue))
+            Next
+        End If
+        ' The program is started from its own folder, where the language texts are read from.
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
         PXELoader.Others.CONSTVER = PXELoader.Others.CONSTVER1
+        PXELoader.Others.gridColumnWidth = CType(StartColumnWidths.Clone(), Double())
         PXELoader.Others.m_MessageHashtable.Clear()
         Dim app As New PXELoader.My.MyApplication()
         Dim onStartup As MethodInfo = GetType(WindowsFormsApplicationBase).GetMethod("OnStartup", Flags)
@@ -26,8 +39,8 @@ Friend Module Harness
     End Function
 
     ''' <summary>Starts the program and opens the main window as the mode dialog's OK does.</summary>
-    Friend Function OpenMainForm(Optional ByVal mode As Integer = 1) As PXELoader.mainForm
-        StartProgram()
+    Friend Function OpenMainForm(Optional ByVal mode As Integer = 1, Optional ByVal freshSettings As Boolean = True) As PXELoader.mainForm
+        StartProgram(freshSettings)
         PXELoader.Others.m_ModeSelect = mode
         Dim form As New PXELoader.mainForm()
         form.Show()
@@ -73,21 +86,41 @@ Friend Module Harness
         Return CStr(form.DataGridView1.Rows(RowOf(form, abbrName)).Cells(column).Value)
     End Function
 
+    Friend Function Answering(ByVal action As Action, ByVal ParamArray answers() As DialogResult) As List(Of String)
+        Return AnsweringFile(action, Nothing, answers)
+    End Function
+
     ''' <summary>
     ''' Runs the action; each message box it raises is answered in turn from answers (the last answer
-    ''' repeats), and the texts of the boxes are returned.
+    ''' repeats), a file dialog is given fileName, and the texts of the message boxes are returned.
     ''' </summary>
-    Friend Function Answering(ByVal action As Action, ByVal ParamArray answers() As DialogResult) As List(Of String)
+    Friend Function AnsweringFile(ByVal action As Action, ByVal fileName As String, ByVal ParamArray answers() As DialogResult) As List(Of String)
         Dim texts As New List(Of String)
+        WhileShown(action,
+            Function(open As Form)
+                Select Case open.GetType().Name
+                    Case "MessageBoxForm"
+                        texts.Add(CStr(open.GetType().GetField("msgbox_text", Flags).GetValue(open)))
+                        open.DialogResult = answers(Math.Min(texts.Count, answers.Length) - 1)
+                    Case "DialogForm"
+                        Dim controls As List(Of Control) = AllControls(open)
+                        controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
+                        controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+                    Case Else
+                        Return False
+                End Select
+                Return True
+            End Function)
+        Return texts
+    End Function
+
+    ''' <summary>Runs the action; each modal form it shows is handed to use until use takes it.</summary>
+    Friend Sub WhileShown(ByVal action As Action, ByVal use As Func(Of Form, Boolean))
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
             Sub()
-                For Each open As Form In Application.OpenForms
-                    If open.GetType().Name = "MessageBoxForm" AndAlso open.Visible Then
-                        texts.Add(CStr(open.GetType().GetField("msgbox_text", Flags).GetValue(open)))
-                        open.DialogResult = answers(Math.Min(texts.Count, answers.Length) - 1)
-                        Exit For
-                    End If
+                For Each open As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                    If open.Visible AndAlso use(open) Then Exit For
                 Next
             End Sub
         timer.Start()
@@ -98,7 +131,15 @@ Friend Module Harness
             timer.Stop()
             timer.Dispose()
         End Try
-        Return texts
+    End Sub
+
+    Private Function AllControls(ByVal parent As Control) As List(Of Control)
+        Dim found As New List(Of Control)
+        For Each child As Control In parent.Controls
+            found.Add(child)
+            found.AddRange(AllControls(child))
+        Next
+        Return found
     End Function
 
 End Module
