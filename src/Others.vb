@@ -811,6 +811,13 @@ Module Others
     ' -------------------------------------------------------------------- 
     '
     Public Sub LogWrite(ByVal logLine As Object)
+        Try
+            ' One line with date and time, appended to <program>.log in the program's folder.
+            IO.File.AppendAllText(IO.Path.Combine(My.Application.Info.DirectoryPath, My.Application.Info.AssemblyName & ".log"), _
+                                  Format(Now, "yyyy/MM/dd HH:mm:ss") & " " & CStr(logLine) & vbCrLf)
+        Catch ex As Exception
+            ' A log that cannot be written does not stop the program.
+        End Try
     End Sub
 
     '

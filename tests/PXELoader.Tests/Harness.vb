@@ -39,8 +39,9 @@ Friend Module Harness
     End Function
 
     ''' <summary>Starts the program and opens the main window as the mode dialog's OK does.</summary>
-    Friend Function OpenMainForm(Optional ByVal mode As Integer = 1, Optional ByVal freshSettings As Boolean = True) As PXELoader.mainForm
+    Friend Function OpenMainForm(Optional ByVal mode As Integer = 1, Optional ByVal freshSettings As Boolean = True, Optional ByVal savedPort As String = Nothing) As PXELoader.mainForm
         StartProgram(freshSettings)
+        If savedPort IsNot Nothing Then PXELoader.My.MySettings.Default.SerialPort = savedPort
         PXELoader.Others.m_ModeSelect = mode
         Dim form As New PXELoader.mainForm()
         form.Show()

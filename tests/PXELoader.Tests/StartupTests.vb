@@ -1,16 +1,9 @@
-Imports System.Collections.ObjectModel
-Imports System.Reflection
-Imports Microsoft.VisualBasic.ApplicationServices
-
 ' J1: the program's start-up as My.MyApplication runs it.
 Public Class StartupTests
 
     <Fact>
     Public Sub StartupLoadsTheLanguageTextsAndTheModeDialogShowsThem()
-        Dim app As New PXELoader.My.MyApplication()
-        ' OnStartup raises the Startup event that MyApplication_Startup handles.
-        Dim onStartup As MethodInfo = GetType(WindowsFormsApplicationBase).GetMethod("OnStartup", BindingFlags.Instance Or BindingFlags.NonPublic)
-        onStartup.Invoke(app, New Object() {New StartupEventArgs(New ReadOnlyCollection(Of String)(New String() {}))})
+        StartProgram()
 
         Assert.Equal("English", PXELoader.Others.m_Language)
         Assert.Equal("Mode Select", PXELoader.Others.GetXMLMessage("ModeSelectFormTitle"))
