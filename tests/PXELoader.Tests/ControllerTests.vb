@@ -10,6 +10,12 @@ Public Class ControllerTests
         If form IsNot Nothing AndAlso Not form.IsDisposed Then form.Close()
     End Sub
 
+    ''' <summary>Opens the main window with the stand-in's port typed into the port box.</summary>
+    Private Sub OpenOn(ByVal line As ControllerLine)
+        form = OpenMainForm()
+        form.cmbPortName.Text = line.Port
+    End Sub
+
     Private Function Read() As List(Of String)
         Return Answering(Sub() form.UpLoad.PerformClick(), DialogResult.Yes, DialogResult.OK)
     End Function
@@ -34,8 +40,7 @@ Public Class ControllerTests
     <Fact>
     Public Sub ReadingTheControllerFillsTheStatusBarAndEveryRow()
         Using line As New ControllerLine("E10", Registers)
-            form = OpenMainForm()
-            form.cmbPortName.Text = line.Port
+            OpenOn(line)
             Assert.Equal({"Read the parameters from the controller (PXE->PC)?", "The parameters were read from the controller."}, Read())
             AssertReadFrom(line)
         End Using
@@ -52,8 +57,7 @@ Public Class ControllerTests
     <Fact>
     Public Sub ControllerBelowE09IsRefusedAndTheGridKept()
         Using line As New ControllerLine("E08", Registers)
-            form = OpenMainForm()
-            form.cmbPortName.Text = line.Port
+            OpenOn(line)
             Assert.Equal({"Read the parameters from the controller (PXE->PC)?", PXELoader.Others.GetXMLMessage("SoftVer")}, Read())
             Assert.Equal("100", CellText(form, "(SV)"))
             Assert.Equal("Ver:", form.VerToolStripStatusLabel.Text)
@@ -103,8 +107,7 @@ Public Class ControllerTests
         Dim log As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PXELoader.log")
         If File.Exists(log) Then File.Delete(log)
         Using line As New ControllerLine("E10", Registers)
-            form = OpenMainForm()
-            form.cmbPortName.Text = line.Port
+            OpenOn(line)
             Read()
         End Using
         form.cmbPortName.Text = ""
