@@ -29,6 +29,9 @@ Friend Module Harness
         End If
         ' The program is started from its own folder, where the language texts are read from.
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        ' Mono's file dialog opens on the Desktop folder when the folder it remembers is gone, and
+        ' first shows a box, which nothing here answers, when that folder is missing too.
+        Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", IO.Path.GetTempPath())
         PXELoader.Others.CONSTVER = PXELoader.Others.CONSTVER1
         PXELoader.Others.gridColumnWidth = CType(StartColumnWidths.Clone(), Double())
         PXELoader.Others.m_MessageHashtable.Clear()
