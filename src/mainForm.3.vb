@@ -560,7 +560,7 @@ Partial Public Class mainForm
             CSVToDataGrid = False
             mIn = New System.IO.StreamReader(fName, System.Text.Encoding.GetEncoding(Others.EncodingCode))
             'グリッドデータを編集中の場合、編集を終了する
-            If dGrid.CurrentCell.IsInEditMode = True Then
+            If dGrid.IsCurrentCellInEditMode = True Then
                 dGrid.EndEdit()
             End If
 

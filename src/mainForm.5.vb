@@ -511,7 +511,7 @@ Partial Public Class mainForm
     ''' <summary>
     ''' Returns a Boolean boxed as Object. mFlag 1 checks and shows the error list, returning False
     ''' if anything is out of range. mFlag 2 only commits the pending edit. Any other flag checks
-    ''' but always returns True. Any exception, including a Nothing CurrentCell, returns False.
+    ''' but always returns True. Any exception returns False.
     ''' </summary>
     Private Function CheckItem(ByVal mFlag As Integer) As Object
         Dim tSVValue As String
@@ -523,7 +523,8 @@ Partial Public Class mainForm
 
         Try
             '强制提交编辑
-            If DataGridView1.CurrentCell.IsInEditMode Then
+            ' Mono leaves no current cell after Enter on the last visible row.
+            If DataGridView1.IsCurrentCellInEditMode Then
                 ' TAB moves the grid out of edit mode so that its cell validation runs. DoEvents
                 ' lets that validation finish before m_DataCheckFlag is read. A set flag ends the
                 ' check with False.

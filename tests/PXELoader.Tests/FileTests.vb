@@ -28,7 +28,12 @@ Public Class FileTests
     <Fact>
     Public Sub SavedFileHoldsHeaderAndOneLineARowAndLoadsBack()
         EditValue(form, "(SV)", "150")
+        ' In the group Input, as a user chooses it, an edit of its last row, P-dF, ends with Enter,
+        ' which leaves no row to move to.
+        Dim tree As TreeView = CType(GetField(form, "m_groupTreeView"), TreeView)
+        tree.SelectedNode = tree.Nodes(0).Nodes(1)
         EditValue(form, "PvT", "K")
+        EditValue(form, "P-dF", "12.5", pressEnter:=True)
         Assert.Equal({"Save the parameters to a file?", "The parameter file was saved."}, Save("a.pxe"))
         Dim lines() As String = File.ReadAllLines(Path.Combine(folder, "a.pxe"))
         Assert.Equal(4 + 34, lines.Length)
@@ -36,14 +41,17 @@ Public Class FileTests
         Assert.Equal({"PILC:", "SerNo:", "Ver:"}, lines.Skip(1).Take(3).ToArray())
         Assert.Equal("(SV),3750", lines(4))
         Assert.Contains("PvT,7", lines)
+        Assert.Contains("P-dF,125", lines)
 
         ' Another value in the file is applied and recalculated on load: 5000 of the -200..1200 span.
         lines(4) = "(SV),5000"
         File.WriteAllLines(Path.Combine(folder, "b.pxe"), lines)
         EditValue(form, "PvT", "K (0-400)")
+        EditValue(form, "P-dF", "5.0", pressEnter:=True)
         Assert.Equal({"Load a parameter file? The values in the grid are replaced.", "The parameter file was loaded."}, Load(Path.Combine(folder, "b.pxe")))
         Assert.Equal("K", CellText(form, "PvT"))
         Assert.Equal("500", CellText(form, "(SV)"))
+        Assert.Equal("12.5", CellText(form, "P-dF"))
         Assert.Equal("-200～1200°C", CellText(form, "(SV)", "Range"))
     End Sub
 

@@ -67,9 +67,10 @@ Friend Module Harness
 
     ''' <summary>
     ''' Types text into a parameter's Value cell (or picks that list item) and ends the edit as the
-    ''' grid does when the cell is left; returns the texts of the message boxes, answered with OK.
+    ''' grid does when the cell is left, or as the Enter key does; returns the texts of the message
+    ''' boxes, answered with OK.
     ''' </summary>
-    Friend Function EditValue(ByVal form As PXELoader.mainForm, ByVal abbrName As String, ByVal text As String) As List(Of String)
+    Friend Function EditValue(ByVal form As PXELoader.mainForm, ByVal abbrName As String, ByVal text As String, Optional ByVal pressEnter As Boolean = False) As List(Of String)
         Dim grid As DataGridView = form.DataGridView1
         Dim row As Integer = RowOf(form, abbrName)
         grid.Rows(row).Visible = True
@@ -81,7 +82,7 @@ Friend Module Harness
         Else
             grid.EditingControl.Text = text
         End If
-        Dim texts As List(Of String) = Answering(Sub() grid.EndEdit(), DialogResult.OK)
+        Dim texts As List(Of String) = Answering(Sub() If pressEnter Then CallPrivate(grid, "ProcessDialogKey", Keys.Enter) Else grid.EndEdit(), DialogResult.OK)
         grid.CancelEdit()
         Return texts
     End Function
