@@ -18,14 +18,16 @@ Friend Module Harness
     ' The column widths a new process starts with.
     Private ReadOnly StartColumnWidths As Double() = CType(PXELoader.Others.gridColumnWidth.Clone(), Double())
 
+    ' The test run's own saved settings: Mono keeps them under XDG_DATA_HOME.
+    Private ReadOnly SettingsFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "pxeloader-settings-" & Guid.NewGuid().ToString("N"))
+
     ''' <summary>Runs the start-up (settings, language texts) through the Startup event.</summary>
     Friend Function StartProgram(Optional ByVal freshSettings As Boolean = True) As PXELoader.My.MyApplication
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", SettingsFolder)
         If freshSettings Then
-            ' Every setting back to its default (Mono's Reset keeps the saved values).
-            Dim settings As PXELoader.My.MySettings = PXELoader.My.MySettings.Default
-            For Each setting As Configuration.SettingsProperty In settings.Properties
-                settings(setting.Name) = ComponentModel.TypeDescriptor.GetConverter(setting.PropertyType).ConvertFromInvariantString(CStr(setting.DefaultValue))
-            Next
+            ' A first start: nothing saved, so every setting is read from its default.
+            If IO.Directory.Exists(SettingsFolder) Then IO.Directory.Delete(SettingsFolder, True)
+            PXELoader.My.MySettings.Default.Reload()
         End If
         ' The program is started from its own folder, where the language texts are read from.
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory

@@ -52,6 +52,8 @@ Public Class WindowTests
         Assert.Equal("Japanese", settings.Language)
         Assert.Equal(shownFont, settings.Font.Name & ", " & settings.Font.SizeInPoints)
 
+        form.ExitToolStripMenuItem.PerformClick()
+        settings.Reload()
         StartProgram(freshSettings:=False)
         Assert.Equal("Japanese", PXELoader.Others.m_Language)
         Assert.Equal("モード選択", PXELoader.Others.GetXMLMessage("ModeSelectFormTitle"))
@@ -101,10 +103,14 @@ Public Class WindowTests
         form.PILCToolStripStatusLabel.Text = "PILC:PXE*4TCA"
         form.SerNoToolStripStatusLabel.Text = "SerNo:1234C"
         form.VerToolStripStatusLabel.Text = "Ver:E10"
-        form.Close()
+        form.ExitToolStripMenuItem.PerformClick()
 
-        PXELoader.My.MySettings.Default.Reload()
+        ' The next start reads what was saved, the settings it never assigned too.
+        Dim settings As PXELoader.My.MySettings = PXELoader.My.MySettings.Default
+        settings.Reload()
+        Assert.Equal({"English", "English", "Japanese"}, {settings.Language, settings.Language1, settings.Language2})
         form = OpenMainForm(freshSettings:=False)
+        Assert.Equal("File", form.FileToolStripMenuItem.Text)
         Assert.Equal("/dev/ttyTEST", form.cmbPortName.Text)
         Assert.Equal(file, GetField(form, "m_CSVFileName"))
         Assert.False(form.VisibleToolStripMenuItem1.Checked)
