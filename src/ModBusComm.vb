@@ -317,9 +317,8 @@ Public Class ModBusComm
             If recvBufferByte(0) <> StationNo Then
                 '受信データの局番エラー
                 InfoText = GetXMLMessage("errorStationNo")
-                ' No return here, so parsing goes on. A True result can then come with ErrorNo =
-                ' 1. Any later error overwrites InfoText.
                 ErrorNo = 1
+                Return False
             End If
 
             If recvBufferByte(1) <> FunctionCode Then

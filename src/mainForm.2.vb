@@ -225,11 +225,11 @@ Partial Public Class mainForm
                         Exit Try
                     End If
 
-                    ' A rejected reply leaves the While, not the Try. Later blocks are not sent,
-                    ' but the store handshake below still runs.
+                    ' A rejected reply ends the send: later blocks are not sent and nothing is
+                    ' stored.
                     If m_sendMBC.recvFunctionCode10 = False Then
                         MessageOutPut(m_sendMBC.InfoText, 3)
-                        Exit While
+                        Exit Try
                     End If
                     wkCounts = 0
                     wkNoFlag = False
@@ -259,6 +259,7 @@ Partial Public Class mainForm
                 If ReadFROMCtrlState(CtrlState) = False Then Exit Try
             End While
 
+            If wkAdress >= 500 Then Exit Try
             bRtn = True
         Catch ex As Exception
             MessageOutPut(ex.Message, 3)

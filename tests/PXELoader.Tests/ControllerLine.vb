@@ -1,9 +1,11 @@
 Imports System.Diagnostics
 Imports System.IO
+Imports System.IO.Ports
+Imports System.Threading
 
 ''' <summary>
-''' A serial line to the controller stand-in: a pty pair made by socat, the stand-in on one end and
-''' Port, for the program, on the other. The test host runs with stubs/bin/ptyshim.so preloaded, so
+''' A serial line to the controller stand-in: a pty pair made by socat, the stand-in (or the test
+''' itself) on one end and Port, for the program, on the other. The test host runs with stubs/bin/ptyshim.so preloaded, so
 ''' SerialPort can open the pty.
 ''' </summary>
 Friend NotInheritable Class ControllerLine
@@ -12,23 +14,61 @@ Friend NotInheritable Class ControllerLine
     Friend ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "pxe-line-" & Guid.NewGuid().ToString("N"))
     Friend ReadOnly Port As String = Path.Combine(Folder, "port")
     Friend ReadOnly Registers As String = Path.Combine(Folder, "registers.txt")
+    Private ReadOnly controllerEnd As String = Path.Combine(Folder, "controller")
     Private ReadOnly socat As Process
     Private ReadOnly standIn As Process
+    Private device As SerialPort
+    Private deviceThread As Thread
+    Private stopping As Boolean
 
     Friend Sub New(ByVal version As String, ByVal ParamArray registerLines() As String)
         Directory.CreateDirectory(Folder)
         If registerLines.Length > 0 Then File.WriteAllLines(Registers, registerLines)
-        Dim controllerEnd As String = Path.Combine(Folder, "controller")
         socat = Process.Start(New ProcessStartInfo("socat", String.Format("pty,raw,echo=0,link={0} pty,raw,echo=0,link={1}", Port, controllerEnd)) With {.UseShellExecute = False})
         Dim waited As Integer = 0
         While Not (File.Exists(Port) AndAlso File.Exists(controllerEnd)) AndAlso waited < 100
             Threading.Thread.Sleep(50)
             waited += 1
         End While
+        If version Is Nothing Then Return
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ControllerStandIn.exe")
         standIn = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1} --version {2} --registers {3}", exe, controllerEnd, version, Registers)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         standIn.StandardOutput.ReadLine()
     End Sub
+
+    ''' <summary>
+    ''' A line with no stand-in: the test itself is the controller, and answers each request frame
+    ''' with answer(frame), from a thread of its own.
+    ''' </summary>
+    Friend Sub New(ByVal answer As Func(Of Byte(), Byte()))
+        Me.New(CStr(Nothing))
+        device = New SerialPort(controllerEnd, 38400, Parity.None, 8, StopBits.One) With {.ReadTimeout = 20}
+        device.Open()
+        deviceThread = New Thread(
+            Sub()
+                Dim frame As New List(Of Byte)
+                While Not stopping
+                    ' A frame ends when the line stays silent for the read timeout.
+                    Try
+                        frame.Add(CByte(device.ReadByte()))
+                        Continue While
+                    Catch ex As TimeoutException
+                    End Try
+                    If frame.Count > 0 Then
+                        Dim reply() As Byte = answer(frame.ToArray())
+                        device.Write(reply, 0, reply.Length)
+                        frame.Clear()
+                    End If
+                End While
+            End Sub)
+        deviceThread.Start()
+    End Sub
+
+    ''' <summary>A reply frame: the bytes, then their Modbus CRC, low byte first.</summary>
+    Friend Shared Function Framed(ByVal ParamArray bytes() As Byte) As Byte()
+        Dim crc As UShort = New PXELoader.ModBusComm().getCRC16(bytes)
+        Return bytes.Concat({CByte(crc And &HFF), CByte(crc >> 8)}).ToArray()
+    End Function
 
     ''' <summary>The stand-in's stored holding registers, by address.</summary>
     Friend Function StoredRegisters() As Dictionary(Of Integer, Integer)
@@ -40,7 +80,13 @@ Friend NotInheritable Class ControllerLine
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        If device IsNot Nothing Then
+            stopping = True
+            deviceThread.Join()
+            device.Close()
+        End If
         For Each running As Process In {standIn, socat}
+            If running Is Nothing Then Continue For
             If Not running.HasExited Then running.Kill()
             running.WaitForExit()
         Next

@@ -87,6 +87,58 @@ Public Class ControllerTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A controller played by the test, of version E10. It refuses each block written
+    ''' (refuseBlocks) or takes it; a store request written to 40114 stays there (keepStore) or is
+    ''' done at once.
+    ''' </summary>
+    Private Shared Function Controller(ByVal refuseBlocks As Boolean, ByVal keepStore As Boolean) As Func(Of Byte(), Byte())
+        Dim store As Byte = 0
+        Return Function(request As Byte())
+                   Select Case request(1)
+                       Case 4
+                           Return ControllerLine.Framed(1, 4, 6, &H31, &H45, &H20, &H30, &H20, &H20)
+                       Case 3
+                           Return ControllerLine.Framed(1, 3, 2, 0, store)
+                       Case Else
+                           If request(3) = 113 AndAlso keepStore Then store = request(8)
+                           If request(3) <> 113 AndAlso refuseBlocks Then Return ControllerLine.Framed(1, &H90, 3)
+                           Return ControllerLine.Framed(request.Take(6).ToArray())
+                   End Select
+               End Function
+    End Function
+
+    Private Function Write() As List(Of String)
+        Return Answering(Sub() form.DownLoad.PerformClick(), DialogResult.Yes, DialogResult.OK)
+    End Function
+
+    <Fact>
+    Public Sub WritingStopsAtABlockTheControllerRefuses()
+        Using line As New ControllerLine(Controller(refuseBlocks:=True, keepStore:=False))
+            OpenOn(line)
+            Assert.Equal({"Write the parameters to the controller (PC->PXE)?", PXELoader.Others.GetXMLMessage("errorCODE3")}, Write())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WritingIsNotReportedDoneWhenTheControllerNeverStores()
+        ' The program gives up after 500 polls of 40114, about a minute.
+        Using line As New ControllerLine(Controller(refuseBlocks:=False, keepStore:=True))
+            OpenOn(line)
+            Assert.Equal({"Write the parameters to the controller (PC->PXE)?"}, Write())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReplyFromAnotherStationIsRefused()
+        StartProgram()
+        Dim modbus As New PXELoader.ModBusComm()
+        modbus.createFunctionCode03_04(3, 1, 40114, 1)
+        modbus.recvBufferByte = ControllerLine.Framed(2, 3, 2, 0, 64)
+        Assert.False(modbus.recvFunctionCode03_04())
+        Assert.Equal(PXELoader.Others.GetXMLMessage("errorStationNo"), modbus.InfoText)
+    End Sub
+
     <Fact>
     Public Sub PortBoxListsThePortsUsesTheTypedOneAndRefusesAnEmptyOne()
         form = OpenMainForm()
