@@ -70,8 +70,9 @@ Friend Class GroupTreeView
                 End If
                 ' Exceptions are swallowed, so a malformed document can leave the tree partly
                 ' filled.
-                Me.EndUpdate()
             Catch ex As Exception
+            Finally
+                Me.EndUpdate()
             End Try
         End Sub
     End Class

@@ -41,7 +41,7 @@ Public Class ModeSelectForm
 
     End Sub
 
-    Private m_newFont As Font
+    Private m_newFont As Font = Others.m_newFont
     Private m_OneClick As Boolean
 
     '-----------------------------------------------------------

@@ -756,7 +756,7 @@ Module Others
                     ' throws here and the method returns False.
                     mretValue = CLng(Math.Round(mValue, 0, MidpointRounding.AwayFromZero))
                     '   該当の変換で値が取得されている場合のみMoveしておく。
-                    m_PCValue = CLng(mValue)         '算出PCValueの格納
+                    m_PCValue = mretValue         '算出PCValueの格納
                 End If
             Catch ex As Exception
                 FormulaToPCValue = False

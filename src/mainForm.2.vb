@@ -585,6 +585,7 @@ Partial Public Class mainForm
             End With
 
         Catch ex As Exception
+            MessageOutPut(ex.Message, 3)
         End Try
     End Sub
 

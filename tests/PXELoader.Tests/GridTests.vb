@@ -1,4 +1,5 @@
 Imports System.Drawing
+Imports System.IO
 
 ' J2 (main window: grid, groups, colours) and J3 (editing a value) through mainForm.
 Public Class GridTests
@@ -50,6 +51,26 @@ Public Class GridTests
         Assert.Equal(Rgb(Color.LightSkyBlue), Rgb(rows(RowOf(form, "HYS")).Cells("AbbrName").Style.BackColor))
     End Sub
 
+    <Fact>
+    Public Sub FaultsInTheLanguageFilesAreShownAndTheTreeStillDrawn()
+        ' A language whose parameter texts stop after the first row, and whose second group has no ID.
+        Dim folder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Faulty")
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(Path.Combine(folder, "ParameterData.XML"), "<NewDataSet><Parameter><Name>Set value</Name><Discription>-</Discription><AttrString></AttrString></Parameter></NewDataSet>")
+        File.WriteAllText(Path.Combine(folder, "Group.XML"), "<Groups><Group Name=""All parameters"" ID=""0"" /><Group Name=""Operation"" /></Groups>")
+        PXELoader.Others.m_Language = "Faulty"
+        Using faulty As New PXELoader.mainForm()
+            Dim texts As List(Of String) = Answering(Sub() faulty.Show(), DialogResult.OK)
+            Directory.Delete(folder, True)
+            Assert.Equal("There is no row at position 1.", texts(0))
+            Dim tree As TreeView = CType(GetField(faulty, "m_groupTreeView"), TreeView)
+            Dim drawn As New Bitmap(tree.Width, tree.Height)
+            tree.DrawToBitmap(drawn, New Rectangle(Point.Empty, tree.Size))
+            Assert.Contains(True, From x In Enumerable.Range(0, drawn.Width) From y In Enumerable.Range(0, drawn.Height) Select drawn.GetPixel(x, y).GetBrightness() < 0.3)
+            faulty.Close()
+        End Using
+    End Sub
+
     Private Shared Function VisibleRows(ByVal grid As DataGridView) As String()
         Return (From r As DataGridViewRow In grid.Rows Where r.Visible Select CStr(r.Cells("AbbrName").Value)).ToArray()
     End Function
@@ -66,6 +87,12 @@ Public Class GridTests
         Assert.Empty(EditValue(form, "CooL", "1.5"))
         Assert.Equal("1.50", CellText(form, "CooL"))
         Assert.Equal("150", CellText(form, "CooL", "PCValue"))
+
+        ' A half step rounds away from zero, in the result and in the parameter alike.
+        Dim parameter As New PXELoader.Others.TParameter() With {.Formula = 3, .FloatPoint = "2", .Value = 0.25}
+        Dim raw As Long
+        Assert.True(parameter.FormulaToPCValue(raw))
+        Assert.Equal({3L, 3L}, {raw, parameter.PCValue})
     End Sub
 
     <Fact>
