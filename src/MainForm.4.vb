@@ -86,8 +86,8 @@ Partial Public Class mainForm
 
         Catch ex As Exception
             mStream.Close()
-            ' The error is shown here and not rethrown.
-            MessageOutPut(ex.Message, 3)
+            ' Rethrown, so that SaveCSVAndText shows the error and reports no success.
+            Throw
         End Try
 
     End Sub
@@ -548,6 +548,7 @@ Partial Public Class mainForm
         Catch ex
             MessageOutPut(ex.Message, 3)
         End Try
+        userOption.Dispose()
     End Sub
 
 #End Region

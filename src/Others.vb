@@ -552,9 +552,9 @@ Module Others
                             End Try
                     End Select
                     lrzValue = Math.Round(m_Value, lFormula, MidpointRounding.AwayFromZero)
-                    ' Only 1 to 3 places get a decimal format. A count of 0, or of 4 or more,
-                    ' prints as a whole number, so 4 places turns 1.2346 into "1". A negative
-                    ' place count makes Math.Round throw and the result is "0".
+                    ' Each place count gets that many decimals, so 4 places show 1.2346 as
+                    ' "1.2346". A count of 0 prints as a whole number. A negative place count
+                    ' makes Math.Round throw and the result is "0".
                     Select Case lFormula
                         Case 1
                             FormatValue = Format(lrzValue, "0.0")
@@ -562,6 +562,8 @@ Module Others
                             FormatValue = Format(lrzValue, "0.00")
                         Case 3
                             FormatValue = Format(lrzValue, "0.000")
+                        Case Is > 3
+                            FormatValue = Format(lrzValue, "0." & New String("0"c, lFormula))
                         Case Else
                             FormatValue = CLng(Math.Round(lrzValue, lFormula, MidpointRounding.AwayFromZero)).ToString()
                     End Select

@@ -6,7 +6,7 @@ Partial Public Class mainForm
 
 #Region "グリッドデータ初期化"
     Private Sub InitGridData()
-        Dim mRow As UShort
+        Dim mRow As Integer
         Dim mComboBoxCell As DataGridViewComboBoxCell
         Dim mAttrString As String
         Dim mAttrStringArray() As String
@@ -55,27 +55,27 @@ Partial Public Class mainForm
                     .Item("Discription").Value = m_dataTable.Rows(mRow).Item("Discription")
                     .Item("Range").ValueType = Type.GetType("System.String")
                     .Item("Range").Value = m_dataTable.Rows(mRow).Item("Range")
-                    .Item("PCValue").ValueType = Type.GetType("System.int32")
+                    .Item("PCValue").ValueType = Type.GetType("System.Int32")
                     .Item("PCValue").Value = m_dataTable.Rows(mRow).Item("PCValue")
-                    .Item("Block").ValueType = Type.GetType("System.int32")
+                    .Item("Block").ValueType = Type.GetType("System.Int32")
                     .Item("Block").Value = m_dataTable.Rows(mRow).Item("Block")
-                    .Item("Adress").ValueType = Type.GetType("System.int64")
+                    .Item("Adress").ValueType = Type.GetType("System.Int64")
                     .Item("Adress").Value = m_dataTable.Rows(mRow).Item("Adress")
                     .Item("FloatPoint").ValueType = Type.GetType("System.int32")
                     .Item("FloatPoint").Value = m_dataTable.Rows(mRow).Item("FloatPoint")
-                    .Item("Min").ValueType = Type.GetType("System.int32")
+                    .Item("Min").ValueType = Type.GetType("System.Int32")
                     .Item("Min").Value = m_dataTable.Rows(mRow).Item("Min")
-                    .Item("Max").ValueType = Type.GetType("System.int32")
+                    .Item("Max").ValueType = Type.GetType("System.Int32")
                     .Item("Max").Value = m_dataTable.Rows(mRow).Item("Max")
                     .Item("InpMin").ValueType = Type.GetType("System.Double")
                     .Item("InpMax").ValueType = Type.GetType("System.Double")
                     .Item("MinMax").ValueType = Type.GetType("System.String")
                     .Item("MinMax").Value = m_dataTable.Rows(mRow).Item("MinMax")
-                    .Item("Formula").ValueType = Type.GetType("System.int32")
+                    .Item("Formula").ValueType = Type.GetType("System.Int32")
                     .Item("Formula").Value = m_dataTable.Rows(mRow).Item("Formula")
                     .Item("BGColor").ValueType = Type.GetType("System.String")
                     .Item("BGColor").Value = m_dataTable.Rows(mRow).Item("BGColor")
-                    .Item("Recalculation").ValueType = Type.GetType("System.int32")
+                    .Item("Recalculation").ValueType = Type.GetType("System.Int32")
                     .Item("Recalculation").Value = m_dataTable.Rows(mRow).Item("Recalculation")
                     .Item("InitValue").ValueType = Type.GetType("System.String")
                     .Item("InitValue").Value = ""
@@ -620,6 +620,7 @@ Partial Public Class mainForm
             mIn.Close()
             CSVToDataGrid = True
         Catch ex As Exception
+            If mIn IsNot Nothing Then mIn.Close()
             MessageOutPut(ex.Message, 3)
         End Try
     End Function
@@ -664,7 +665,8 @@ Partial Public Class mainForm
             myWriter.Close()
         Catch ex As Exception
             myWriter.Close()
-            MessageOutPut(ex.Message, 3)
+            ' Rethrown, so that SaveCSVAndText shows the error and reports no success.
+            Throw
         End Try
     End Sub
 #End Region

@@ -807,6 +807,7 @@ Partial Public Class mainForm
         Catch ex As Exception
             MessageOutPut(ex.Message, 3)
         End Try
+        tHelpForm.Dispose()
     End Sub
 
     Private Sub HelpToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpToolStripMenuItem1.Click

@@ -78,7 +78,7 @@ Namespace My
                 End If
 
                 ' A missing file ends the application at once. A file that exists but fails to
-                ' load only shows the error, and startup goes on.
+                ' load shows the error, then ends it too.
                 If IO.File.Exists(m_xmlMessagesFileName) Then
                     xmlMessagesDoc.Load(m_xmlMessagesFileName)
                 Else
@@ -98,6 +98,7 @@ Namespace My
                 End If
             Catch ex As Exception
                 MessageOutPut(ex.Message, 3)
+                End
             End Try
         End Sub
         Private Sub MessageOutPut(ByVal msg As String, ByVal mFlag As Integer)
