@@ -5,8 +5,8 @@ Imports System.Threading
 
 ''' <summary>
 ''' A serial line to the controller stand-in: a pty pair made by socat, the stand-in (or the test
-''' itself) on one end and Port, for the program, on the other. The test host runs with stubs/bin/ptyshim.so preloaded, so
-''' SerialPort can open the pty.
+''' itself) on one end and Port, for the program, on the other. The test host runs with
+''' stubs/bin/ptyshim.so preloaded, so SerialPort can open the pty.
 ''' </summary>
 Friend NotInheritable Class ControllerLine
     Implements IDisposable
