@@ -11,7 +11,7 @@
 Imports System.IO
 Imports System.IO.Ports
 
-Module ControllerStandIn
+Public Module ControllerStandIn
 
     Private Const StationNo As Byte = 1
     Private Const StoreRegister As Integer = 113      ' 40114
@@ -45,22 +45,30 @@ Module ControllerStandIn
             port.ReadTimeout = 20
             port.Open()
             Console.WriteLine("controller stand-in on " & args(0))
-            Dim frame As New List(Of Byte)
-            Do
-                ' A frame ends when the line stays silent for the read timeout.
-                Try
-                    frame.Add(CByte(port.ReadByte()))
-                    Continue Do
-                Catch ex As TimeoutException
-                End Try
-                If frame.Count > 0 Then
-                    Dim reply() As Byte = Answer(frame.ToArray())
-                    If reply IsNot Nothing Then port.Write(reply, 0, reply.Length)
-                    frame.Clear()
-                End If
-            Loop
+            Serve(port, AddressOf Answer, Function() True)
         End Using
     End Function
+
+    ''' <summary>
+    ''' Answers each request frame that arrives on the port with answer(frame) (Nothing sends no
+    ''' reply), while running() holds. The tests serve a controller of their own through it.
+    ''' </summary>
+    Public Sub Serve(ByVal port As SerialPort, ByVal answer As Func(Of Byte(), Byte()), ByVal running As Func(Of Boolean))
+        Dim frame As New List(Of Byte)
+        While running()
+            ' A frame ends when the line stays silent for the read timeout.
+            Try
+                frame.Add(CByte(port.ReadByte()))
+                Continue While
+            Catch ex As TimeoutException
+            End Try
+            If frame.Count > 0 Then
+                Dim reply() As Byte = answer(frame.ToArray())
+                If reply IsNot Nothing Then port.Write(reply, 0, reply.Length)
+                frame.Clear()
+            End If
+        End While
+    End Sub
 
     ''' <summary>Two characters a register, low byte first, from register index first on.</summary>
     Private Sub PutText(ByVal registers() As UShort, ByVal first As Integer, ByVal text As String)

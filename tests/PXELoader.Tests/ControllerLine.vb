@@ -44,23 +44,7 @@ Friend NotInheritable Class ControllerLine
         Me.New(CStr(Nothing))
         device = New SerialPort(controllerEnd, 38400, Parity.None, 8, StopBits.One) With {.ReadTimeout = 20}
         device.Open()
-        deviceThread = New Thread(
-            Sub()
-                Dim frame As New List(Of Byte)
-                While Not stopping
-                    ' A frame ends when the line stays silent for the read timeout.
-                    Try
-                        frame.Add(CByte(device.ReadByte()))
-                        Continue While
-                    Catch ex As TimeoutException
-                    End Try
-                    If frame.Count > 0 Then
-                        Dim reply() As Byte = answer(frame.ToArray())
-                        device.Write(reply, 0, reply.Length)
-                        frame.Clear()
-                    End If
-                End While
-            End Sub)
+        deviceThread = New Thread(Sub() ControllerStandIn.ControllerStandIn.Serve(device, answer, Function() Not stopping))
         deviceThread.Start()
     End Sub
 
