@@ -1,6 +1,6 @@
 Imports System.IO
 
-' J7 (PXE->PC), J8 (PC->PXE), J9 (port box) and J17 (log) against the controller stand-in.
+' PXE->PC, PC->PXE, the port box and the log against the controller stand-in.
 Public Class ControllerTests
     Implements IDisposable
 

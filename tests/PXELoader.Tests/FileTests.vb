@@ -1,6 +1,6 @@
 Imports System.IO
 
-' J4 (load a .pxe file), J5 (save it) and J6 (text report) through the menu handlers and their dialogs.
+' Loading a .pxe file, saving it and the text report through the menu handlers and their dialogs.
 Public Class FileTests
     Implements IDisposable
 

@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports System.IO
 
-' J2 (main window: grid, groups, colours) and J3 (editing a value) through mainForm.
+' The main window (grid, groups, colours) and editing a value through mainForm.
 Public Class GridTests
     Implements IDisposable
 

@@ -1,4 +1,4 @@
-' J1: the program's start-up as My.MyApplication runs it.
+' The program's start-up as My.MyApplication runs it.
 Public Class StartupTests
 
     <Fact>

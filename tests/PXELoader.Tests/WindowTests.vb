@@ -1,6 +1,6 @@
 Imports System.IO
 
-' J10 (view), J11 (options), J12 (help), J13 (version), J14 (settings kept across runs), J15 (exit).
+' View, options, help, version, settings kept across runs, and exit.
 Public Class WindowTests
     Implements IDisposable
 
