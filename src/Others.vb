@@ -96,7 +96,7 @@ Module Others
     '   MessageOutPut の出力区分
     Public Enum E_MessageFlag
         MessageLogFile = 1          'ログのみ
-        ErroeMessageLogFile = 2     'ログとエラー表示
+        ErrorMessageLogFile = 2     'ログとエラー表示
         ErrorMessageStop = 3        'ログとエラー表示（処理中止）
     End Enum
 

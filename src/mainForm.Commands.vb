@@ -166,12 +166,12 @@ Partial Public Class mainForm
 
                         MessageOutPut(Others.GetXMLMessage("loadMessage"), 10)
                     Catch ex
-                        MessageOutPut(ex.Message, 3)
+                        MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
                     End Try
                 End If
             End With
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
 
     End Sub
@@ -197,7 +197,7 @@ Partial Public Class mainForm
                 MessageOutPut(Others.GetXMLMessage("saveMessage"), 10)
             End If
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
 
     End Sub
@@ -239,7 +239,7 @@ Partial Public Class mainForm
                 End If
             End With
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
             b = False
         End Try
 
@@ -268,7 +268,7 @@ Partial Public Class mainForm
             RcvData = False
 
             If Not SerialPort1.IsOpen Then
-                MessageOutPut(Others.GetXMLMessage("SerialPortConnectMessage"), 3)
+                MessageOutPut(Others.GetXMLMessage("SerialPortConnectMessage"), E_MessageFlag.ErrorMessageStop)
                 Exit Function
             End If
 
@@ -326,7 +326,7 @@ Partial Public Class mainForm
                         ReDim m_sendMBC.recvBufferByte(0)
                         m_sendMBC.recvBufferString = ""
                         m_sendMBC.InfoText = Others.GetXMLMessage("errorDataAnswer")
-                        MessageOutPut(m_sendMBC.InfoText, 3)
+                        MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                         Exit Function
                     End If
 
@@ -334,13 +334,13 @@ Partial Public Class mainForm
                     If ReadSerialPortData() = False Then
                         m_sendMBC.recvBufferString = BitConverter.ToString(m_sendMBC.recvBufferByte)
                         m_sendMBC.InfoText = Others.GetXMLMessage("errorDataLength")
-                        MessageOutPut(m_sendMBC.InfoText, 3)
+                        MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                         Exit Function
                     End If
 
                     ' check the string len 
                     If m_sendMBC.recvFunctionCode03_04() = False Then
-                        MessageOutPut(m_sendMBC.InfoText, 3)
+                        MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                         Exit Function
                     End If
 
@@ -357,7 +357,7 @@ Partial Public Class mainForm
             Loop
             RcvData = True
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
 
     End Function
@@ -399,7 +399,7 @@ Partial Public Class mainForm
                 End If
             Next
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
 
     End Function
@@ -413,7 +413,7 @@ Partial Public Class mainForm
         Try
             Me.Close()
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Sub
 
@@ -530,7 +530,7 @@ Partial Public Class mainForm
             CharToolStripStatusLabel4.ForeColor = CType(m_CharColor(3), System.Drawing.Color)
 
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Sub
 
@@ -546,7 +546,7 @@ Partial Public Class mainForm
         Try
             userOption.ShowDialog()
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
         userOption.Dispose()
     End Sub
@@ -617,7 +617,7 @@ Partial Public Class mainForm
             SplitContainer1.Enabled = True
             DataGridView1.Enabled = True
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
 
     End Sub
@@ -687,7 +687,7 @@ Partial Public Class mainForm
             SplitContainer1.Enabled = True
             DataGridView1.Enabled = True
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
 
     End Sub
@@ -721,7 +721,7 @@ Partial Public Class mainForm
 
             End If
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
             GetGridValueByAdress = False
         End Try
     End Function
@@ -761,7 +761,7 @@ Partial Public Class mainForm
                 SetGridValueByAdress = False
             End If
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
             SetGridValueByAdress = False
         End Try
     End Function
@@ -790,7 +790,7 @@ Partial Public Class mainForm
                 GetGridValueByAbbrName = False
             End If
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
             GetGridValueByAbbrName = False
         End Try
     End Function
@@ -813,7 +813,7 @@ Partial Public Class mainForm
                 GetGridPCValueByAbbrName = False
             End If
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
             GetGridPCValueByAbbrName = False
         End Try
     End Function
@@ -836,7 +836,7 @@ Partial Public Class mainForm
             End If
 
         Catch ex
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Sub
 
@@ -845,18 +845,18 @@ Partial Public Class mainForm
 #Region " Message Output "
 
     ''' <summary>
-    ''' mFlag 1 logs only. 2 logs and shows an error box. 3 logs, sets the status text and shows an
-    ''' error box. Any other value (10 is used for success) sets the status text and shows an
-    ''' information box without logging.
+    ''' MessageLogFile (1) logs only. ErrorMessageLogFile (2) logs and shows an error box.
+    ''' ErrorMessageStop (3) logs, sets the status text and shows an error box. Any other value (10
+    ''' is used for success) sets the status text and shows an information box without logging.
     ''' </summary>
     Private Sub MessageOutPut(ByVal msg As String, ByVal mFlag As Integer)
         Select Case mFlag
-            Case 1
+            Case E_MessageFlag.MessageLogFile
                 Others.LogWrite(msg)
-            Case 2
+            Case E_MessageFlag.ErrorMessageLogFile
                 Others.LogWrite(msg)
                 MsgBox(msg, MsgBoxStyle.Critical, Text)
-            Case 3
+            Case E_MessageFlag.ErrorMessageStop
                 Others.LogWrite(msg)
                 CommunicationResult.Text = msg
                 MsgBox(msg, MsgBoxStyle.Critical, Text)

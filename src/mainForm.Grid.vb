@@ -100,7 +100,7 @@ Partial Public Class mainForm
             Call SetGridInitValue()
             Call GridValueCompare()
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Sub
 #End Region
@@ -134,7 +134,7 @@ Partial Public Class mainForm
                 End If
             Next mRow
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Sub
 #End Region
@@ -330,7 +330,7 @@ Partial Public Class mainForm
 
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Sub
 #End Region
@@ -444,7 +444,7 @@ Partial Public Class mainForm
             ' this method returns.
             My.Application.DoEvents()
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Sub
 #End Region
@@ -467,7 +467,7 @@ Partial Public Class mainForm
             Next
             My.Application.DoEvents()
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Sub
 #End Region
@@ -543,7 +543,7 @@ Partial Public Class mainForm
             End If
         Catch ex As Exception
             GetBGColor = False
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Function
 #End Region
@@ -570,25 +570,25 @@ Partial Public Class mainForm
             mStr = mIn.ReadLine()
             If mStr.Contains("PXE Loader Version ") = False Then
                 mIn.Close()
-                MessageOutPut(GetXMLMessage("loadErrorMessage1"), 3)
+                MessageOutPut(GetXMLMessage("loadErrorMessage1"), E_MessageFlag.ErrorMessageStop)
                 Exit Function
             End If
             mStr = mIn.ReadLine()
             If mStr.Contains("PILC:") = False Then
                 mIn.Close()
-                MessageOutPut(GetXMLMessage("loadErrorMessage2"), 3)
+                MessageOutPut(GetXMLMessage("loadErrorMessage2"), E_MessageFlag.ErrorMessageStop)
                 Exit Function
             End If
             mStr = mIn.ReadLine()
             If mStr.Contains("SerNo:") = False Then
                 mIn.Close()
-                MessageOutPut(GetXMLMessage("loadErrorMessage3"), 3)
+                MessageOutPut(GetXMLMessage("loadErrorMessage3"), E_MessageFlag.ErrorMessageStop)
                 Exit Function
             End If
             mStr = mIn.ReadLine()
             If mStr.Contains("Ver:") = False Then
                 mIn.Close()
-                MessageOutPut(GetXMLMessage("loadErrorMessage4"), 3)
+                MessageOutPut(GetXMLMessage("loadErrorMessage4"), E_MessageFlag.ErrorMessageStop)
                 Exit Function
             End If
 
@@ -621,7 +621,7 @@ Partial Public Class mainForm
             CSVToDataGrid = True
         Catch ex As Exception
             If mIn IsNot Nothing Then mIn.Close()
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Function
 #End Region

@@ -432,7 +432,7 @@ Partial Public Class mainForm
             End Select
         Catch ex As Exception
 
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
 
 
@@ -742,7 +742,7 @@ Partial Public Class mainForm
 
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
 
 
@@ -805,7 +805,7 @@ Partial Public Class mainForm
 
             tHelpForm.ShowDialog()
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
         tHelpForm.Dispose()
     End Sub
@@ -819,7 +819,7 @@ Partial Public Class mainForm
             ' MessageOutPut.
             Process.Start(IO.Path.Combine(tFilePath, My.Settings.Language, "Help.htm"))
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
 
 
@@ -839,7 +839,7 @@ Partial Public Class mainForm
 
 
             If Not SerialPort1.IsOpen Then
-                MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), 3)
+                MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), E_MessageFlag.ErrorMessageStop)
                 Exit Function
             End If
 
@@ -851,7 +851,7 @@ Partial Public Class mainForm
             ' A Modbus RTU read request for function 03 or 04 is always 8 bytes: station,
             ' function, two address bytes, two count bytes and a two-byte CRC.
             If tSendLen <> 8 Then
-                MessageOutPut(GetXMLMessage("errorDataLength"), 3)
+                MessageOutPut(GetXMLMessage("errorDataLength"), E_MessageFlag.ErrorMessageStop)
                 Exit Function
             End If
 
@@ -867,7 +867,7 @@ Partial Public Class mainForm
                 m_sendMBC.recvBufferByte = New Byte(0) {}
                 m_sendMBC.recvBufferString = ""
                 m_sendMBC.InfoText = GetXMLMessage("errorDataAnswer")
-                MessageOutPut(m_sendMBC.InfoText, 3)
+                MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
 
                 Exit Function
             End If
@@ -875,21 +875,21 @@ Partial Public Class mainForm
             If Not ReadSerialPortData() Then
                 m_sendMBC.recvBufferString = BitConverter.ToString(m_sendMBC.recvBufferByte)
                 m_sendMBC.InfoText = GetXMLMessage("errorDataLength")
-                MessageOutPut(m_sendMBC.InfoText, 3)
+                MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
 
                 Exit Function
             End If
 
             '校验数据数据是否合法
             If m_sendMBC.recvFunctionCode03_04() = False Then
-                MessageOutPut(m_sendMBC.InfoText, 3)
+                MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                 Exit Function
             End If
 
             RcvVerSerial = True
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
 
 

@@ -125,7 +125,7 @@ Partial Public Class mainForm
             ' An empty or blank port name stops here with a message before any port setting
             ' changes.
             If (IsNothing(cmbPortName.Text)) Or (Trim(cmbPortName.Text).Equals("")) Then
-                MessageOutPut(GetXMLMessage("SerialPortMessage"), 3)
+                MessageOutPut(GetXMLMessage("SerialPortMessage"), E_MessageFlag.ErrorMessageStop)
                 Return False
             End If
 
@@ -141,7 +141,7 @@ Partial Public Class mainForm
 
             bOpen = True
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
         Return bOpen
     End Function
@@ -159,7 +159,7 @@ Partial Public Class mainForm
 
         Try
             If SerialPort1.IsOpen = False Then
-                MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), 3)
+                MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), E_MessageFlag.ErrorMessageStop)
                 Exit Try
             End If
 
@@ -214,21 +214,21 @@ Partial Public Class mainForm
                         m_sendMBC.recvBufferByte = New Byte(0) {}
                         m_sendMBC.recvBufferString = ""
                         m_sendMBC.InfoText = GetXMLMessage("errorDataAnswer")
-                        MessageOutPut(m_sendMBC.InfoText, 3)
+                        MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                         Exit Try
                     End If
 
                     If ReadSerialPortData() = False Then
                         m_sendMBC.recvBufferString = BitConverter.ToString(m_sendMBC.recvBufferByte)
                         m_sendMBC.InfoText = GetXMLMessage("errorDataLength")
-                        MessageOutPut(m_sendMBC.InfoText, 3)
+                        MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                         Exit Try
                     End If
 
                     ' A rejected reply ends the send: later blocks are not sent and nothing is
                     ' stored.
                     If m_sendMBC.recvFunctionCode10 = False Then
-                        MessageOutPut(m_sendMBC.InfoText, 3)
+                        MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                         Exit Try
                     End If
                     wkCounts = 0
@@ -262,7 +262,7 @@ Partial Public Class mainForm
             If wkAdress >= 500 Then Exit Try
             bRtn = True
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
 
         Return bRtn
@@ -288,19 +288,19 @@ Partial Public Class mainForm
                     m_sendMBC.recvBufferByte = New Byte(0) {}
                     m_sendMBC.recvBufferString = ""
                     m_sendMBC.InfoText = GetXMLMessage("errorDataAnswer")
-                    MessageOutPut(m_sendMBC.InfoText, 3)
+                    MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                     Exit Try
                 End If
 
                 If ReadSerialPortData() = False Then
                     m_sendMBC.recvBufferString = BitConverter.ToString(m_sendMBC.recvBufferByte)
                     m_sendMBC.InfoText = GetXMLMessage("errorDataLength")
-                    MessageOutPut(m_sendMBC.InfoText, 3)
+                    MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                     Exit Try
                 End If
 
                 If m_sendMBC.recvFunctionCode03_04 = False Then
-                    MessageOutPut(m_sendMBC.InfoText, 3)
+                    MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                     Exit Try
                 End If
                 ' Only the first returned word is used, since exactly one register is requested.
@@ -308,10 +308,10 @@ Partial Public Class mainForm
 
                 bRtn = True
             Else
-                MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), 3)
+                MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), E_MessageFlag.ErrorMessageStop)
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
             bRtn = False
         End Try
         Return bRtn
@@ -331,28 +331,28 @@ Partial Public Class mainForm
                     m_sendMBC.recvBufferByte = New Byte(0) {}
                     m_sendMBC.recvBufferString = ""
                     m_sendMBC.InfoText = GetXMLMessage("errorDataAnswer")
-                    MessageOutPut(m_sendMBC.InfoText, 3)
+                    MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                     Exit Try
                 End If
 
                 If ReadSerialPortData() = False Then
                     m_sendMBC.recvBufferString = BitConverter.ToString(m_sendMBC.recvBufferByte)
                     m_sendMBC.InfoText = GetXMLMessage("errorDataLength")
-                    MessageOutPut(m_sendMBC.InfoText, 3)
+                    MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                     Exit Try
                 End If
 
                 If m_sendMBC.recvFunctionCode10 = False Then
-                    MessageOutPut(m_sendMBC.InfoText, 3)
+                    MessageOutPut(m_sendMBC.InfoText, E_MessageFlag.ErrorMessageStop)
                     Exit Try
                 End If
 
                 bRtn = True
             Else
-                MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), 3)
+                MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), E_MessageFlag.ErrorMessageStop)
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
             bRtn = False
         End Try
         Return bRtn
@@ -371,7 +371,7 @@ Partial Public Class mainForm
             If t = 400 Then Return False
             bRtn = True
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
         Return bRtn
     End Function
@@ -388,7 +388,7 @@ Partial Public Class mainForm
             If timerCounter >= 400 Then Return False
             bRtn = True
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
         Return bRtn
     End Function
@@ -585,7 +585,7 @@ Partial Public Class mainForm
             End With
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Sub
 

@@ -95,7 +95,7 @@ Partial Public Class mainForm
             ' are reported and give False.
             VerSerial = True
         Catch ex As Exception
-            Call MessageOutPut(ex.Message, 3)
+            Call MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Function
     Private Function Ver(ByRef mVer As String) As Boolean
@@ -122,7 +122,7 @@ Partial Public Class mainForm
             End If
             Ver = True
         Catch ex As Exception
-            Call MessageOutPut(ex.Message, 3)
+            Call MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Function
     Private Function ColorFormula1() As Boolean
@@ -294,7 +294,7 @@ Partial Public Class mainForm
             ' Lets the grid repaint before control returns.
             My.Application.DoEvents()
         Catch ex As Exception
-            Call MessageOutPut(ex.Message, 3)
+            Call MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Sub
     Private Sub GridValueCompare()
@@ -358,7 +358,7 @@ Partial Public Class mainForm
 
             My.Application.DoEvents()
         Catch ex As Exception
-            Call MessageOutPut(ex.Message, 3)
+            Call MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
     End Sub
     '/////////////////////////////////////////////////////////////////////////
@@ -442,7 +442,7 @@ Partial Public Class mainForm
             If StringToDouble(mSv) < StringToDouble(sMin) Then CompareSVByMinMax = True
             If StringToDouble(mSv) > StringToDouble(sMax) Then CompareSVByMinMax = True
         Catch ex As Exception
-            Call MessageOutPut(ex.Message, 3)
+            Call MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
         End Try
 
     End Function

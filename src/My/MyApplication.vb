@@ -31,7 +31,7 @@ Namespace My
             ' The designer sets IsSingleInstance to False, so this check is what keeps one copy.
             ' The current process is counted too, hence "> 1".
             If Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName).Length > 1 Then
-                MessageOutPut(GetXMLMessage("DiagnosticsProcess"), 3)
+                MessageOutPut(GetXMLMessage("DiagnosticsProcess"), E_MessageFlag.ErrorMessageStop)
                 End
             End If
         End Sub
@@ -51,7 +51,7 @@ Namespace My
                 m_xmlItemsFileName = IO.Path.Combine(mLanguages, "Itemes.XML")
 
             Catch ex As Exception
-                MessageOutPut(ex.Message, 3)
+                MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
             End Try
         End Sub
         Private Sub SetXMLMessage()
@@ -68,7 +68,7 @@ Namespace My
                 End If
 
             Catch ex As Exception
-                MessageOutPut(ex.Message, 3)
+                MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
             End Try
         End Sub
         Private Sub loadXmlFile()
@@ -97,7 +97,7 @@ Namespace My
                     End
                 End If
             Catch ex As Exception
-                MessageOutPut(ex.Message, 3)
+                MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
                 End
             End Try
         End Sub
@@ -105,7 +105,7 @@ Namespace My
             Select Case mFlag
                 Case E_MessageFlag.MessageLogFile
                     LogWrite(msg)
-                Case E_MessageFlag.ErroeMessageLogFile
+                Case E_MessageFlag.ErrorMessageLogFile
                     LogWrite(msg)
                     MsgBox(msg, MsgBoxStyle.Critical, GetXMLMessage("FormTitle"))
                 Case E_MessageFlag.ErrorMessageStop
