@@ -10,8 +10,8 @@ Public Class ModBusComm
     Public StationNo As Byte                '局番
     Public Address As UInt16                'アドレス
     Public FunctionCode As Byte             'ファンク0ションコード
-    Public WriteWordData(127) As UInt16     'ライトデータ
-    Public ReadWordData(127) As UInt16      'リードデータ
+    Public WriteWordData(DATA_MAX) As UInt16     'ライトデータ
+    Public ReadWordData(DATA_MAX) As UInt16      'リードデータ
     Public WordDataLength As UInt16         'ワードデータ数
     Public sendBufferByte(0) As Byte         '送信データバイト
     Public recvBufferByte(0) As Byte         '受信データバイト
@@ -55,7 +55,7 @@ Public Class ModBusComm
             ' echoed back.
             Address = ChangeAdress(sendAddress)     'アドレス 
 
-            FunctionCode = 16
+            FunctionCode = FUNCTION_CODE_10
             ' The frame has 7 header bytes plus 2 per word, then 2 CRC bytes. For example, 3 words
             ' give 13 bytes before the CRC and 15 after.
             WordDataLength = sendLength      '書込みワードデータ数
@@ -192,7 +192,7 @@ Public Class ModBusComm
 
             ' A normal reply is 8 bytes: station, code, address, count, CRC. An exception reply is
             ' 5 bytes: station, code + 128, exception code, CRC.
-            If recvBufferByte.Length <> 8 And recvBufferByte.Length <> 5 Then
+            If recvBufferByte.Length <> FUNCTION_10_LENTH And recvBufferByte.Length <> FUNCTION_ERROR_LENTH Then
                 '受信データバイト数エラー
                 InfoText = GetXMLMessage("errorDataAnswer")
                 ErrorNo = 1
@@ -206,7 +206,7 @@ Public Class ModBusComm
             End If
             If recvBufferByte(1) <> FunctionCode Then
                 'エラー応答
-                If recvBufferByte(1) = CByte(FunctionCode + 128) Then
+                If recvBufferByte(1) = CByte(FunctionCode + FUNCTION_ERROR_CODE) Then
                     Return recvFunctionErrorCode()
                 Else
                     InfoText = GetXMLMessage("errorFunctionCode")
@@ -323,7 +323,7 @@ Public Class ModBusComm
 
             If recvBufferByte(1) <> FunctionCode Then
                 'エラー応答
-                If recvBufferByte(1) = CByte(FunctionCode + 128) Then
+                If recvBufferByte(1) = CByte(FunctionCode + FUNCTION_ERROR_CODE) Then
                     Return recvFunctionErrorCode()
                 Else
                     InfoText = GetXMLMessage("errorFunctionCode")
@@ -581,17 +581,17 @@ Public Class ModBusComm
 
         '最低受信データはエラーの５バイト
 
-        If recvBufferByte.Length < 5 Then
+        If recvBufferByte.Length < FUNCTION_ERROR_LENTH Then
             Return False
         End If
 
         '受信したファンクションコードのチェック
         If recvBufferByte(1) <> FunctionCode Then
             'エラー応答でない場合は異常終了
-            If recvBufferByte(1) <> CType(FunctionCode + 128, Byte) Then
+            If recvBufferByte(1) <> CType(FunctionCode + FUNCTION_ERROR_CODE, Byte) Then
                 Return False
             Else
-                If recvBufferByte.Length >= 5 Then
+                If recvBufferByte.Length >= FUNCTION_ERROR_LENTH Then
                     Return True
                 Else
                     Return False
@@ -605,13 +605,13 @@ Public Class ModBusComm
         ' The check uses >=, so trailing extra bytes still count as complete. The recv parsers
         ' then require the exact length. Codes other than 3, 4 and 16 never complete.
         Select Case recvBufferByte(1)
-            Case 3, 4
+            Case FUNCTION_CODE_03, FUNCTION_CODE_04
                 recvRegByteByte = recvBufferByte(2)
                 If recvBufferByte.Length >= recvRegByteByte + 5 Then
                     result = True
                 End If
-            Case 16
-                If recvBufferByte.Length >= 8 Then
+            Case FUNCTION_CODE_10
+                If recvBufferByte.Length >= FUNCTION_10_LENTH Then
                     result = True
                 End If
         End Select

@@ -511,7 +511,7 @@ Module Others
 
             ' Formula 8 skips decimal handling because its fraction is the lower time unit, not a
             ' decimal place.
-            If m_Formula <> 8 Then
+            If m_Formula <> TIME_DATA_TYPE Then
                 ' FloatPoint must be set before this call. New does not initialise it, and Equals
                 ' on Nothing throws here outside any Try.
                 If m_FloatPoint.Equals(ABBR_PVD) Then
@@ -540,7 +540,7 @@ Module Others
             Try
                 ' Formats the stored Value and does not recompute it from PCValue, so
                 ' FormulaToValue must run first after PCValue changes.
-                If m_Formula <> 8 Then
+                If m_Formula <> TIME_DATA_TYPE Then
                     Select Case m_FloatPoint
                         Case ABBR_PVD
                             lFormula = m_Pvd
@@ -584,7 +584,7 @@ Module Others
 
             retFormulaRound = 0
             '  時間分秒系を除く　Formula8 以外
-            If Me.m_Formula <> 8 Then
+            If Me.m_Formula <> TIME_DATA_TYPE Then
                 lFormula = 0
                 '   小数点に従った丸め込み
                 If m_FloatPoint.Equals(ABBR_PVD) Then
@@ -721,7 +721,7 @@ Module Others
                 mtValue = Me.m_Value    '　該当単位数値
                 mValue = 0              '　計算用PCVALUE
                 m_PCValue = 0           '　変換後PCVALUE
-                If (m_Formula <> 8) Then
+                If (m_Formula <> TIME_DATA_TYPE) Then
                     '   PVDはエンジニヤリング単位に変換する。
                     If m_FloatPoint.Equals(ABBR_PVD) Then            '小数点別の変換はPVD_OR_ALLにより変更する。
                         ' With FloatPoint "Pvd" the value is first shifted to whole steps. For

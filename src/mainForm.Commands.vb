@@ -286,7 +286,7 @@ Partial Public Class mainForm
             ' is looked at again. A mapped one starts the next block; an unmapped one is skipped
             ' on the second pass, when len is 0.
             Do While i <= m_maxAdress
-                If (Not (m_AdressHashtable(i) Is Nothing)) And len <= 57 Then
+                If (Not (m_AdressHashtable(i) Is Nothing)) And len <= RECVSENDWORD_MAX Then
                     If Not DataLenFlag Then
                         len = 1
                         d_adress = i
@@ -374,7 +374,7 @@ Partial Public Class mainForm
             rvd = 0
             ' Polls at most 200 times with Others.Sleep(2) between polls. Returns False if
             ' recvFunctionEnd never reports a complete reply.
-            For n = 0 To 199
+            For n = 0 To WAITNUM - 1
                 If SerialPort1.BytesToRead > 0 Then
                     ' expand the buffer
                     i = SerialPort1.BytesToRead
@@ -395,7 +395,7 @@ Partial Public Class mainForm
                     ReadSerialPortData = True
                     Exit Function
                 Else
-                    Others.Sleep(2)
+                    Others.Sleep(WAITTIME)
                 End If
             Next
         Catch ex As Exception

@@ -18,7 +18,7 @@ Partial Public Class mainForm
             For mRow = 0 To (m_dataTable.Rows.Count - 1)
                 DataGridView1.RowCount += 1
                 '行の高さを直に合わせる
-                DataGridView1.Rows(mRow).MinimumHeight = 34
+                DataGridView1.Rows(mRow).MinimumHeight = GRIDROWHEIGHT
                 With DataGridView1.Rows(mRow).Cells
                     .Item("AbbrName").ValueType = Type.GetType("System.String")
                     .Item("AbbrName").Value = m_dataTable.Rows(mRow).Item("AbbrName")
@@ -360,8 +360,8 @@ Partial Public Class mainForm
                 mStr = Others.GetXMLMessage("PvUName1")
             End If
             m_tParameter.AbbrName = "Pvb"
-            m_tParameter.Min = -1999
-            m_tParameter.Max = 9999
+            m_tParameter.Min = INPUTMINVALUE
+            m_tParameter.Max = INPUTMAXVALUE
             ' Recalculation first sets global input bounds. It converts raw -1999 and 9999 with
             ' formula 0 and the Pvd decimal point. Each row's InpMin and InpMax are then clamped
             ' to these bounds.
@@ -407,7 +407,7 @@ Partial Public Class mainForm
                         Else
                             mUnitStr = ChgDBItemToString(.Item("Unit").Value)
                         End If
-                        If .Item("Formula").Value <> 8 Then
+                        If .Item("Formula").Value <> TIME_DATA_TYPE Then
                             '最小値の入力可能 Value
                             m_tParameter.PCValue = m_tParameter.Min
                             m_tParameter.Value = m_tParameter.FormulaToValue()

@@ -476,8 +476,8 @@ Partial Public Class mainForm
     ''' </summary>
     Private Function ChangeValueToPC(ByVal mValue As UInt16) As Int16
 
-        If mValue > 32767 Then
-            ChangeValueToPC = CType(-65536 + CType(mValue, Int32), Int16)
+        If mValue > MAXVALUE Then
+            ChangeValueToPC = CType(-MAXINT + mValue, Int16)
         Else
             ChangeValueToPC = CType(mValue, Int16)
         End If
@@ -494,7 +494,7 @@ Partial Public Class mainForm
     Private Function ChangeValueToMachine(ByVal mValue As Int16) As UInt16
 
         If mValue < 0 Then
-            ChangeValueToMachine = CType(65536 + CType(mValue, Int32), UInt16)
+            ChangeValueToMachine = CType(MAXINT + mValue, UInt16)
         Else
             ChangeValueToMachine = CType(mValue, UInt16)
         End If

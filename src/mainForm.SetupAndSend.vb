@@ -46,7 +46,7 @@ Partial Public Class mainForm
             .Parent = Me
             .Font = m_newFont
             .TabIndex = 3
-            .ItemHeight = 20
+            .ItemHeight = TREEITEMHEIGHT
         End With
         Me.SplitContainer1.Panel1.Controls.Add(m_groupTreeView)
 
@@ -154,7 +154,7 @@ Partial Public Class mainForm
         Dim wkCounts As UShort
         Dim wkNoFlag As Boolean
         Dim wkDataFlag As Boolean
-        Dim wkSndData(128) As UShort
+        Dim wkSndData(DATA_ARRAY_MAX) As UShort
         Dim bRtn As Boolean = False
 
         Try
@@ -180,7 +180,7 @@ Partial Public Class mainForm
                 ' address with no hashtable entry, or once it holds 58 values: adding is allowed
                 ' while wkCounts is at most 57, so the last add brings it to 58. wkSndData has 129
                 ' slots, so 58 always fits.
-                If (Not (m_AdressHashtable.Item(wkAdress) Is Nothing)) And (wkCounts <= 57) Then
+                If (Not (m_AdressHashtable.Item(wkAdress) Is Nothing)) And (wkCounts <= RECVSENDWORD_MAX) Then
                     If wkNoFlag = False Then
                         wkCounts = 1
                         wkStart = wkAdress
@@ -239,7 +239,7 @@ Partial Public Class mainForm
             ' Store handshake on register 40114. Wait until the register reads 0, write 64 (bit 6)
             ' to it, then wait for it to return to 0. Each wait polls up to 500 times at 100 ms,
             ' about 50 seconds. wkAdress is reused here only as the poll counter.
-            CtrlState = 64 'BIT06
+            CtrlState = FROMCTRLVALUE 'BIT06
             wkAdress = 0
             If ReadFROMCtrlState(CtrlState) = False Then Exit Try
             While wkAdress < 500 And CtrlState <> 0
@@ -249,7 +249,7 @@ Partial Public Class mainForm
             End While
 
             If wkAdress >= 500 Then Exit Try
-            If SendFROMCtrlState(64) = False Then Exit Try
+            If SendFROMCtrlState(FROMCTRLVALUE) = False Then Exit Try
 
             wkAdress = 0
             If ReadFROMCtrlState(CtrlState) = False Then Exit Try
@@ -275,7 +275,7 @@ Partial Public Class mainForm
         Try
             If SerialPort1.IsOpen Then
                 m_sendMBC.Init()
-                m_sendMBC.createFunctionCode03_04(3, 1, 40114, 1)
+                m_sendMBC.createFunctionCode03_04(FUNCTION_CODE_03, 1, FROMCTRLADRESS, 1)
                 ' A Modbus RTU read request is 8 bytes: address, function, two start bytes, two
                 ' count bytes and a two-byte CRC. Any other length means the frame was not built.
                 If (m_sendMBC.sendBufferByte.Length <> 8) Then
@@ -324,7 +324,7 @@ Partial Public Class mainForm
                 '1.发送模式10指令
                 m_sendMBC.Init()
                 value(0) = ctrlValue
-                m_sendMBC.createFunctionCode10(1, 40114, 1, value)
+                m_sendMBC.createFunctionCode10(1, FROMCTRLADRESS, 1, value)
                 SerialPort1.Write(m_sendMBC.sendBufferByte, 0, m_sendMBC.sendBufferByte.Length)
                 SndWait()
                 If RcvWait() = False Then
@@ -363,12 +363,12 @@ Partial Public Class mainForm
             Dim t As Integer = 0
             ' Waits at most 400 passes of Sleep(1) for the output buffer to drain. That is at
             ' least 400 ms, longer on a coarse system timer.
-            While t < 400 And SerialPort1.BytesToWrite > 0
-                Sleep(1)
+            While t < SENDWAITNUM And SerialPort1.BytesToWrite > 0
+                Sleep(SENDWAITTIME1)
                 t += 1
             End While
 
-            If t = 400 Then Return False
+            If t = SENDWAITNUM Then Return False
             bRtn = True
         Catch ex As Exception
             MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
@@ -381,11 +381,11 @@ Partial Public Class mainForm
         Try
             ' Returns as soon as any byte has arrived, not a full frame. Checking the reply length
             ' is left to ReadSerialPortData.
-            While timerCounter < 400 And SerialPort1.BytesToRead <= 0
-                Sleep(1)
+            While timerCounter < RECVWAITNUM And SerialPort1.BytesToRead <= 0
+                Sleep(RECVWAITTIME1)
                 timerCounter += 1
             End While
-            If timerCounter >= 400 Then Return False
+            If timerCounter >= RECVWAITNUM Then Return False
             bRtn = True
         Catch ex As Exception
             MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)

@@ -12,7 +12,7 @@ Partial Public Class mainForm
         Dim sTmp, sTmpData As String
         Try
 
-            lRet = RcvVerSerial(4, 1, 30042, 3)
+            lRet = RcvVerSerial(FUNCTION_CODE_04, 1, 30042, 3)
 
             If (lRet) Then
                 With m_sendMBC
@@ -43,7 +43,7 @@ Partial Public Class mainForm
 
             ' Of the nine words, word 0 is skipped. Words 1 to 4 plus the low byte of word 5 form
             ' the model code. The high byte of word 5 through word 8 form the serial number.
-            lRet = RcvVerSerial(3, 1, 40001, 9)
+            lRet = RcvVerSerial(FUNCTION_CODE_03, 1, 40001, 9)
 
             If (lRet) Then
                 With m_sendMBC
@@ -106,7 +106,7 @@ Partial Public Class mainForm
             ' Cleared first so the caller gets an empty string on any failure. Unlike VerSerial,
             ' there is no trim and no minimum-version check here.
             mVer = ""
-            lRet = RcvVerSerial(4, 1, 30042, 3)
+            lRet = RcvVerSerial(FUNCTION_CODE_04, 1, 30042, 3)
             If (lRet) Then
                 With m_sendMBC
                     sTmpData = ChgToChar(.ReadWordData(0) Mod 256)
