@@ -23,17 +23,17 @@ Public Class HelpForm
 
     Private Sub SetEnvironment()
         Dim strTemp As String = ""
-        Dim ErrMsg As String = ""
+        Dim strToolTip As String = ""
         Try
 
-            strTemp = GetXMLItem("VersionTitle", ErrMsg)
+            strTemp = GetXMLItem("VersionTitle", strToolTip)
             Me.Text = strTemp
 
             ' CONSTVER already holds the version text trimmed at startup.
             strTemp = CONSTVER
             PXELoderVersion.Text = strTemp
 
-            strTemp = GetXMLItem("PXELoderCopyright", ErrMsg)
+            strTemp = GetXMLItem("PXELoderCopyright", strToolTip)
             PXELoderCopyright.Text = strTemp
 
         Catch ex As Exception

@@ -576,7 +576,7 @@ Public Class ModBusComm
 
         ' Tells whether enough bytes have arrived to stop receiving. False means both "too short"
         ' and "unexpected function code".
-        Dim recvRegByteByte As Integer
+        Dim recvDataByteLen As Integer
         Dim result As Boolean = False
 
         '最低受信データはエラーの５バイト
@@ -606,8 +606,8 @@ Public Class ModBusComm
         ' then require the exact length. Codes other than 3, 4 and 16 never complete.
         Select Case recvBufferByte(1)
             Case FUNCTION_CODE_03, FUNCTION_CODE_04
-                recvRegByteByte = recvBufferByte(2)
-                If recvBufferByte.Length >= recvRegByteByte + 5 Then
+                recvDataByteLen = recvBufferByte(2)
+                If recvBufferByte.Length >= recvDataByteLen + 5 Then
                     result = True
                 End If
             Case FUNCTION_CODE_10

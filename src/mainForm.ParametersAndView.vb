@@ -27,33 +27,33 @@ Partial Public Class mainForm
     ''' </summary>
     Private Sub SetAlarm(ByVal mNo As Integer, ByVal mAlarm As Integer)
 
-        Dim tMin As String
-        Dim tMax As String
+        Dim tLowMinMax As String
+        Dim tHighMinMax As String
         Dim tAlarmRowIndex(1) As Integer
-        Dim tSingleValue() As String
-        Dim tHotWater() As String
+        Dim tHighAbbrName() As String
+        Dim tLowAbbrName() As String
 
-        tHotWater = {"AL1 A1-L", "AL2 A2-L"}
-        tSingleValue = {"A1-H", "A2-H"}
+        tLowAbbrName = {"AL1 A1-L", "AL2 A2-L"}
+        tHighAbbrName = {"A1-H", "A2-H"}
         '查找gridView
-        tAlarmRowIndex(0) = CType(m_AbbrNameHashtable.Item(tHotWater(mNo - 1)), Integer)
-        tAlarmRowIndex(1) = CType(m_AbbrNameHashtable.Item(tSingleValue(mNo - 1)), Integer)
+        tAlarmRowIndex(0) = CType(m_AbbrNameHashtable.Item(tLowAbbrName(mNo - 1)), Integer)
+        tAlarmRowIndex(1) = CType(m_AbbrNameHashtable.Item(tHighAbbrName(mNo - 1)), Integer)
 
         If tAlarmRowIndex(0) >= DataGridView1.Rows.Count _
         Or tAlarmRowIndex(1) >= DataGridView1.Rows.Count Then Exit Sub
 
 
         With DataGridView1
-            tMin = CType(.Rows(tAlarmRowIndex(0)).Cells("MinMax").Value, String)
-            tMax = CType(.Rows(tAlarmRowIndex(1)).Cells("MinMax").Value, String)
+            tLowMinMax = CType(.Rows(tAlarmRowIndex(0)).Cells("MinMax").Value, String)
+            tHighMinMax = CType(.Rows(tAlarmRowIndex(1)).Cells("MinMax").Value, String)
         End With
 
-        Dim tMin1() As String = tMin.Split(","c)
-        Dim tMax1() As String = tMax.Split(","c)
+        Dim tLowRange() As String = tLowMinMax.Split(","c)
+        Dim tHighRange() As String = tHighMinMax.Split(","c)
 
 
         ' Anything other than exactly four parts leaves both rows unchanged.
-        If tMin1.Length <> 4 Or tMax1.Length <> 4 Then Exit Sub
+        If tLowRange.Length <> 4 Or tHighRange.Length <> 4 Then Exit Sub
 
 
         Select Case mAlarm
@@ -63,8 +63,8 @@ Partial Public Class mainForm
                     .Formula = 1
                     ' A non-numeric part throws InvalidCastException. Nothing in this method
                     ' catches it, so it reaches the caller.
-                    .Min = CType(tMin1(0), Integer)
-                    .Max = CType(tMin1(1), Integer)
+                    .Min = CType(tLowRange(0), Integer)
+                    .Max = CType(tLowRange(1), Integer)
                 End With
 
                 With DataGridView1.Rows(tAlarmRowIndex(0)).Cells
@@ -75,8 +75,8 @@ Partial Public Class mainForm
             Case 5 To 11
                 With m_tParameter
                     .Formula = 2
-                    .Min = CType(tMin1(2), Integer)
-                    .Max = CType(tMin1(3), Integer)
+                    .Min = CType(tLowRange(2), Integer)
+                    .Max = CType(tLowRange(3), Integer)
                 End With
 
                 With DataGridView1.Rows(tAlarmRowIndex(0)).Cells
@@ -92,8 +92,8 @@ Partial Public Class mainForm
             Case 16, 20, 24, 28
                 With m_tParameter
                     .Formula = 1
-                    .Min = CType(tMin1(0), Integer)
-                    .Max = CType(tMin1(1), Integer)
+                    .Min = CType(tLowRange(0), Integer)
+                    .Max = CType(tLowRange(1), Integer)
                 End With
 
                 With DataGridView1.Rows(tAlarmRowIndex(0)).Cells
@@ -104,8 +104,8 @@ Partial Public Class mainForm
 
                 With m_tParameter
                     .Formula = 1
-                    .Min = CType(tMax1(0), Integer)
-                    .Max = CType(tMax1(1), Integer)
+                    .Min = CType(tHighRange(0), Integer)
+                    .Max = CType(tHighRange(1), Integer)
                 End With
 
                 With DataGridView1.Rows(tAlarmRowIndex(1)).Cells
@@ -117,8 +117,8 @@ Partial Public Class mainForm
             Case 17, 21, 25, 29
                 With m_tParameter
                     .Formula = 2
-                    .Min = CType(tMin1(2), Integer)
-                    .Max = CType(tMin1(3), Integer)
+                    .Min = CType(tLowRange(2), Integer)
+                    .Max = CType(tLowRange(3), Integer)
                 End With
 
                 With DataGridView1.Rows(tAlarmRowIndex(0)).Cells
@@ -129,8 +129,8 @@ Partial Public Class mainForm
 
                 With m_tParameter
                     .Formula = 2
-                    .Min = CType(tMax1(2), Integer)
-                    .Max = CType(tMax1(3), Integer)
+                    .Min = CType(tHighRange(2), Integer)
+                    .Max = CType(tHighRange(3), Integer)
                 End With
 
                 With DataGridView1.Rows(tAlarmRowIndex(1)).Cells
@@ -142,8 +142,8 @@ Partial Public Class mainForm
             Case 18, 22, 26, 30
                 With m_tParameter
                     .Formula = 2
-                    .Min = CType(tMin1(2), Integer)
-                    .Max = CType(tMin1(3), Integer)
+                    .Min = CType(tLowRange(2), Integer)
+                    .Max = CType(tLowRange(3), Integer)
                 End With
 
                 With DataGridView1.Rows(tAlarmRowIndex(0)).Cells
@@ -154,8 +154,8 @@ Partial Public Class mainForm
 
                 With m_tParameter
                     .Formula = 1
-                    .Min = CType(tMax1(0), Integer)
-                    .Max = CType(tMax1(1), Integer)
+                    .Min = CType(tHighRange(0), Integer)
+                    .Max = CType(tHighRange(1), Integer)
                 End With
 
 
@@ -168,8 +168,8 @@ Partial Public Class mainForm
             Case 19, 23, 27, 31
                 With m_tParameter
                     .Formula = 1
-                    .Min = CType(tMin1(0), Integer)
-                    .Max = CType(tMin1(1), Integer)
+                    .Min = CType(tLowRange(0), Integer)
+                    .Max = CType(tLowRange(1), Integer)
                 End With
 
                 With DataGridView1.Rows(tAlarmRowIndex(0)).Cells
@@ -180,8 +180,8 @@ Partial Public Class mainForm
 
                 With m_tParameter
                     .Formula = 2
-                    .Min = CType(tMax1(2), Integer)
-                    .Max = CType(tMax1(3), Integer)
+                    .Min = CType(tHighRange(2), Integer)
+                    .Max = CType(tHighRange(3), Integer)
                 End With
                 With DataGridView1.Rows(tAlarmRowIndex(1)).Cells
                     .Item("Min").Value = m_tParameter.Min
@@ -198,10 +198,10 @@ Partial Public Class mainForm
 
 
         Dim tPvU As Integer
-        Dim tPvTComTemp As Integer
-        Dim tPvF As Integer
-        Dim tPvb As Integer
-        Dim tPvd As Integer
+        Dim tPvT As Integer
+        Dim tIndexPvF As Integer
+        Dim tIndexPvb As Integer
+        Dim tIndexPvd As Integer
         Dim tPvFValue As Integer
         Dim tPvbValue As Integer
         Dim tPvdValue As Integer
@@ -212,114 +212,114 @@ Partial Public Class mainForm
         ' where it also picks the combo item. PvU must be 0 or 1 and PvT 0 to 16; any other value
         ' throws IndexOutOfRangeException, which the Catch below reports. Example: PvU=1 and PvT=2
         ' give Pvb=-300, PvF=1500, Pvd=0.
-        Dim at(,,) As Integer = New Integer(1, 16, 2) {}
+        Dim tRange(,,) As Integer = New Integer(1, 16, 2) {}
 
 
         '格式化数据
-        at(0, 0, 0) = -200
-        at(0, 0, 1) = 600
-        at(0, 0, 2) = 0
-        at(0, 1, 0) = -1999
-        at(0, 1, 1) = 5000
-        at(0, 1, 2) = 1
-        at(0, 2, 0) = -200
-        at(0, 2, 1) = 850
-        at(0, 2, 2) = 0
-        at(0, 3, 0) = -1999
-        at(0, 3, 1) = 5000
-        at(0, 3, 2) = 1
+        tRange(0, 0, 0) = -200
+        tRange(0, 0, 1) = 600
+        tRange(0, 0, 2) = 0
+        tRange(0, 1, 0) = -1999
+        tRange(0, 1, 1) = 5000
+        tRange(0, 1, 2) = 1
+        tRange(0, 2, 0) = -200
+        tRange(0, 2, 1) = 850
+        tRange(0, 2, 2) = 0
+        tRange(0, 3, 0) = -1999
+        tRange(0, 3, 1) = 5000
+        tRange(0, 3, 2) = 1
 
-        at(0, 4, 0) = 0
-        at(0, 4, 1) = 800
-        at(0, 4, 2) = 0
-        at(0, 5, 0) = 0
-        at(0, 5, 1) = 4000
-        at(0, 5, 2) = 1
-        at(0, 6, 0) = 0
-        at(0, 6, 1) = 400
-        at(0, 6, 2) = 0
-        at(0, 7, 0) = -200
-        at(0, 7, 1) = 1200
-        at(0, 7, 2) = 0
-        at(0, 8, 0) = 0
-        at(0, 8, 1) = 4000
-        at(0, 8, 2) = 1
-        at(0, 9, 0) = -200
-        at(0, 9, 1) = 400
-        at(0, 9, 2) = 0
-        at(0, 10, 0) = -1999
-        at(0, 10, 1) = 4000
-        at(0, 10, 2) = 1
-        at(0, 11, 0) = 0
-        at(0, 11, 1) = 1600
-        at(0, 11, 2) = 0
-        at(0, 12, 0) = 0
-        at(0, 12, 1) = 1800
-        at(0, 12, 2) = 0
-        at(0, 13, 0) = 0
-        at(0, 13, 1) = 1600
-        at(0, 13, 2) = 0
-        at(0, 14, 0) = -200
-        at(0, 14, 1) = 800
-        at(0, 14, 2) = 0
-        at(0, 15, 0) = 0
-        at(0, 15, 1) = 1300
-        at(0, 15, 2) = 0
-        at(0, 16, 0) = 0
-        at(0, 16, 1) = 1300
-        at(0, 16, 2) = 0
+        tRange(0, 4, 0) = 0
+        tRange(0, 4, 1) = 800
+        tRange(0, 4, 2) = 0
+        tRange(0, 5, 0) = 0
+        tRange(0, 5, 1) = 4000
+        tRange(0, 5, 2) = 1
+        tRange(0, 6, 0) = 0
+        tRange(0, 6, 1) = 400
+        tRange(0, 6, 2) = 0
+        tRange(0, 7, 0) = -200
+        tRange(0, 7, 1) = 1200
+        tRange(0, 7, 2) = 0
+        tRange(0, 8, 0) = 0
+        tRange(0, 8, 1) = 4000
+        tRange(0, 8, 2) = 1
+        tRange(0, 9, 0) = -200
+        tRange(0, 9, 1) = 400
+        tRange(0, 9, 2) = 0
+        tRange(0, 10, 0) = -1999
+        tRange(0, 10, 1) = 4000
+        tRange(0, 10, 2) = 1
+        tRange(0, 11, 0) = 0
+        tRange(0, 11, 1) = 1600
+        tRange(0, 11, 2) = 0
+        tRange(0, 12, 0) = 0
+        tRange(0, 12, 1) = 1800
+        tRange(0, 12, 2) = 0
+        tRange(0, 13, 0) = 0
+        tRange(0, 13, 1) = 1600
+        tRange(0, 13, 2) = 0
+        tRange(0, 14, 0) = -200
+        tRange(0, 14, 1) = 800
+        tRange(0, 14, 2) = 0
+        tRange(0, 15, 0) = 0
+        tRange(0, 15, 1) = 1300
+        tRange(0, 15, 2) = 0
+        tRange(0, 16, 0) = 0
+        tRange(0, 16, 1) = 1300
+        tRange(0, 16, 2) = 0
 
-        at(1, 0, 0) = -300
-        at(1, 0, 1) = 1100
-        at(1, 0, 2) = 0
-        at(1, 1, 0) = -1999
-        at(1, 1, 1) = 8000
-        at(1, 1, 2) = 1
-        at(1, 2, 0) = -300
-        at(1, 2, 1) = 1500
-        at(1, 2, 2) = 0
-        at(1, 3, 0) = -1999
-        at(1, 3, 1) = 8000
-        at(1, 3, 2) = 1
-        at(1, 4, 0) = 0
-        at(1, 4, 1) = 1500
-        at(1, 4, 2) = 0
-        at(1, 5, 0) = 0
-        at(1, 5, 1) = 7000
-        at(1, 5, 2) = 1
-        at(1, 6, 0) = 0
-        at(1, 6, 1) = 700
-        at(1, 6, 2) = 0
-        at(1, 7, 0) = -300
-        at(1, 7, 1) = 2200
-        at(1, 7, 2) = 0
-        at(1, 8, 0) = 0
-        at(1, 8, 1) = 7000
-        at(1, 8, 2) = 1
-        at(1, 9, 0) = -300
-        at(1, 9, 1) = 700
-        at(1, 9, 2) = 0
-        at(1, 10, 0) = -1999
-        at(1, 10, 1) = 7000
-        at(1, 10, 2) = 1
-        at(1, 11, 0) = 0
-        at(1, 11, 1) = 2900
-        at(1, 11, 2) = 0
-        at(1, 12, 0) = 0
-        at(1, 12, 1) = 3200
-        at(1, 12, 2) = 0
-        at(1, 13, 0) = 0
-        at(1, 13, 1) = 2900
-        at(1, 13, 2) = 0
-        at(1, 14, 0) = -300
-        at(1, 14, 1) = 1400
-        at(1, 14, 2) = 0
-        at(1, 15, 0) = 0
-        at(1, 15, 1) = 2300
-        at(1, 15, 2) = 0
-        at(1, 16, 0) = 0
-        at(1, 16, 1) = 2300
-        at(1, 16, 2) = 0
+        tRange(1, 0, 0) = -300
+        tRange(1, 0, 1) = 1100
+        tRange(1, 0, 2) = 0
+        tRange(1, 1, 0) = -1999
+        tRange(1, 1, 1) = 8000
+        tRange(1, 1, 2) = 1
+        tRange(1, 2, 0) = -300
+        tRange(1, 2, 1) = 1500
+        tRange(1, 2, 2) = 0
+        tRange(1, 3, 0) = -1999
+        tRange(1, 3, 1) = 8000
+        tRange(1, 3, 2) = 1
+        tRange(1, 4, 0) = 0
+        tRange(1, 4, 1) = 1500
+        tRange(1, 4, 2) = 0
+        tRange(1, 5, 0) = 0
+        tRange(1, 5, 1) = 7000
+        tRange(1, 5, 2) = 1
+        tRange(1, 6, 0) = 0
+        tRange(1, 6, 1) = 700
+        tRange(1, 6, 2) = 0
+        tRange(1, 7, 0) = -300
+        tRange(1, 7, 1) = 2200
+        tRange(1, 7, 2) = 0
+        tRange(1, 8, 0) = 0
+        tRange(1, 8, 1) = 7000
+        tRange(1, 8, 2) = 1
+        tRange(1, 9, 0) = -300
+        tRange(1, 9, 1) = 700
+        tRange(1, 9, 2) = 0
+        tRange(1, 10, 0) = -1999
+        tRange(1, 10, 1) = 7000
+        tRange(1, 10, 2) = 1
+        tRange(1, 11, 0) = 0
+        tRange(1, 11, 1) = 2900
+        tRange(1, 11, 2) = 0
+        tRange(1, 12, 0) = 0
+        tRange(1, 12, 1) = 3200
+        tRange(1, 12, 2) = 0
+        tRange(1, 13, 0) = 0
+        tRange(1, 13, 1) = 2900
+        tRange(1, 13, 2) = 0
+        tRange(1, 14, 0) = -300
+        tRange(1, 14, 1) = 1400
+        tRange(1, 14, 2) = 0
+        tRange(1, 15, 0) = 0
+        tRange(1, 15, 1) = 2300
+        tRange(1, 15, 2) = 0
+        tRange(1, 16, 0) = 0
+        tRange(1, 16, 1) = 2300
+        tRange(1, 16, 2) = 0
 
 
         Try
@@ -336,9 +336,9 @@ Partial Public Class mainForm
 
             tIndexPvT = CType(m_AbbrNameHashtable.Item("PvT"), Integer)
             tIndexPvU = CType(m_AbbrNameHashtable.Item("PvU"), Integer)
-            tPvF = CType(m_AbbrNameHashtable.Item("PvF"), Integer)
-            tPvb = CType(m_AbbrNameHashtable.Item("Pvb"), Integer)
-            tPvd = CType(m_AbbrNameHashtable.Item("Pvd"), Integer)
+            tIndexPvF = CType(m_AbbrNameHashtable.Item("PvF"), Integer)
+            tIndexPvb = CType(m_AbbrNameHashtable.Item("Pvb"), Integer)
+            tIndexPvd = CType(m_AbbrNameHashtable.Item("Pvd"), Integer)
 
             '判断gridView.Rows的index越界
             If tIndexPvT >= DataGridView1.Rows.Count _
@@ -348,7 +348,7 @@ Partial Public Class mainForm
                 With DataGridView1
 
                     'Pvd是0时候为.1，1时候为1，Pvd的中间值是原始值，一定不变
-                    tPvTComTemp = CType(.Rows(tIndexPvT).Cells("PCValue").Value, Integer)
+                    tPvT = CType(.Rows(tIndexPvT).Cells("PCValue").Value, Integer)
                     tPvU = CType(.Rows(tIndexPvU).Cells("PCValue").Value, Integer)
 
                 End With
@@ -363,31 +363,31 @@ Partial Public Class mainForm
                 Case 1
                     '设定Pvb,上下线随PvU变化
 
-                    With DataGridView1.Rows(tPvb).Cells
-                        .Item("PCValue").Value = at(tPvU, tPvTComTemp, 0)
+                    With DataGridView1.Rows(tIndexPvb).Cells
+                        .Item("PCValue").Value = tRange(tPvU, tPvT, 0)
                     End With
 
-                    With DataGridView1.Rows(tPvF).Cells
-                        .Item("PCValue").Value = at(tPvU, tPvTComTemp, 1)
+                    With DataGridView1.Rows(tIndexPvF).Cells
+                        .Item("PCValue").Value = tRange(tPvU, tPvT, 1)
                     End With
 
-                    With DataGridView1.Rows(tPvd).Cells
-                        .Item("PCValue").Value = at(tPvU, tPvTComTemp, 2)
+                    With DataGridView1.Rows(tIndexPvd).Cells
+                        .Item("PCValue").Value = tRange(tPvU, tPvT, 2)
 
                         Dim cBox As DataGridViewComboBoxCell = CType(.Item("Value"), DataGridViewComboBoxCell)
                         ' The item index equals the Pvd value just written, so the shown text
                         ' stays in step with PCValue. The combo must therefore hold at least two
                         ' items.
-                        .Item("Value").Value = cBox.Items(at(tPvU, tPvTComTemp, 2))
+                        .Item("Value").Value = cBox.Items(tRange(tPvU, tPvT, 2))
                     End With
 
                 Case 2
 
                     '设定Pvb和PvF随Pvd变化
                     With DataGridView1
-                        tPvdValue = .Rows(tPvd).Cells("PCValue").Value
-                        tPvbValue = .Rows(tPvb).Cells("PCValue").Value
-                        tPvFValue = .Rows(tPvF).Cells("PCValue").Value
+                        tPvdValue = .Rows(tIndexPvd).Cells("PCValue").Value
+                        tPvbValue = .Rows(tIndexPvb).Cells("PCValue").Value
+                        tPvFValue = .Rows(tIndexPvF).Cells("PCValue").Value
                     End With
 
 
@@ -404,7 +404,7 @@ Partial Public Class mainForm
 
                     ' The clamp comes after scaling so that the written values stay inside each
                     ' row's Min..Max. Example: Pvb 850 becomes 8500 and is then cut down to Max.
-                    With DataGridView1.Rows(tPvb).Cells
+                    With DataGridView1.Rows(tIndexPvb).Cells
                         If tPvbValue < .Item("Min").Value Then
                             tPvbValue = .Item("Min").Value
                         End If
@@ -415,7 +415,7 @@ Partial Public Class mainForm
                         End If
                     End With
 
-                    With DataGridView1.Rows(tPvF).Cells
+                    With DataGridView1.Rows(tIndexPvF).Cells
                         If tPvFValue < .Item("Min").Value Then
                             tPvFValue = .Item("Min").Value
                         End If
@@ -426,8 +426,8 @@ Partial Public Class mainForm
                     End With
 
                     With DataGridView1
-                        .Rows(tPvb).Cells("PCValue").Value = tPvbValue
-                        .Rows(tPvF).Cells("PCValue").Value = tPvFValue
+                        .Rows(tIndexPvb).Cells("PCValue").Value = tPvbValue
+                        .Rows(tIndexPvF).Cells("PCValue").Value = tPvFValue
                     End With
             End Select
         Catch ex As Exception

@@ -70,7 +70,7 @@ Partial Public Class mainForm
         SelectGridData(CByte(CInt(tvea.Node.Tag.ToString)))
     End Sub
 
-    Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub mainForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Dim oMB As My.MySettings = My.Settings   '设置数据
 
         ' Settings are saved only if the grid columns were created. If setup stopped early, the
@@ -395,9 +395,9 @@ Partial Public Class mainForm
     Private Sub InitdataGridTable(ByVal mLanguages As String)
         Dim icoln As Integer
         Dim mGridPath As Object
-        Dim langDataSet, xlsDataSet As New DataSet
+        Dim langDataSet, paramDataSet As New DataSet
         Dim langDT As DataTable
-        Dim xlsDT As DataTable
+        Dim paramDT As DataTable
         Dim srdData As StringReader
         Dim msg As String = ""
 
@@ -414,8 +414,8 @@ Partial Public Class mainForm
             End If
 
             srdData = New StringReader(My.Resources.Data)
-            xlsDataSet.ReadXml(srdData, XmlReadMode.InferSchema)
-            xlsDT = xlsDataSet.Tables(0)
+            paramDataSet.ReadXml(srdData, XmlReadMode.InferSchema)
+            paramDT = paramDataSet.Tables(0)
 
             m_dataTable = New DataTable("dataTable")
             With m_dataTable.Columns
@@ -447,31 +447,31 @@ Partial Public Class mainForm
             ' Resource rows and language rows are paired by position. Both must list the
             ' parameters in the same order, and the language file needs at least as many rows as
             ' the resource data.
-            For icoln = 0 To xlsDT.Rows.Count - 1
+            For icoln = 0 To paramDT.Rows.Count - 1
 
                 newRow = m_dataTable.NewRow
-                newRow("AbbrName") = ChgDBItemToString(xlsDT.Rows(icoln).Item("AbbrName"))
+                newRow("AbbrName") = ChgDBItemToString(paramDT.Rows(icoln).Item("AbbrName"))
                 newRow("Name") = ChgDBItemToString(langDT.Rows(icoln).Item("Name"))
                 newRow("Discription") = ChgDBItemToString(langDT.Rows(icoln).Item("Discription"))
                 newRow("AttrString") = ChgDBItemToString(langDT.Rows(icoln).Item("AttrString"))
 
-                newRow("Value") = ChgDBItemToDouble(xlsDT.Rows(icoln).Item("Value"))
-                newRow("Unit") = ChgDBItemToString(xlsDT.Rows(icoln).Item("Unit"))
-                newRow("Range") = ChgDBItemToString(xlsDT.Rows(icoln).Item("Range"))
+                newRow("Value") = ChgDBItemToDouble(paramDT.Rows(icoln).Item("Value"))
+                newRow("Unit") = ChgDBItemToString(paramDT.Rows(icoln).Item("Unit"))
+                newRow("Range") = ChgDBItemToString(paramDT.Rows(icoln).Item("Range"))
 
-                newRow("PCValue") = ChgDBItemToLong(xlsDT.Rows(icoln).Item("PCValue"))
-                newRow("Block") = ChgDBItemToShort(xlsDT.Rows(icoln).Item("Block"))
-                newRow("Adress") = ChgDBItemToLong(xlsDT.Rows(icoln).Item("Adress"))
-                newRow("FloatPoint") = ChgDBItemToString(xlsDT.Rows(icoln).Item("FloatPoint"))
+                newRow("PCValue") = ChgDBItemToLong(paramDT.Rows(icoln).Item("PCValue"))
+                newRow("Block") = ChgDBItemToShort(paramDT.Rows(icoln).Item("Block"))
+                newRow("Adress") = ChgDBItemToLong(paramDT.Rows(icoln).Item("Adress"))
+                newRow("FloatPoint") = ChgDBItemToString(paramDT.Rows(icoln).Item("FloatPoint"))
 
-                newRow("Min") = ChgDBItemToShort(xlsDT.Rows(icoln).Item("Min"))
-                newRow("Max") = ChgDBItemToShort(xlsDT.Rows(icoln).Item("Max"))
+                newRow("Min") = ChgDBItemToShort(paramDT.Rows(icoln).Item("Min"))
+                newRow("Max") = ChgDBItemToShort(paramDT.Rows(icoln).Item("Max"))
 
-                newRow("MinMax") = ChgDBItemToString(xlsDT.Rows(icoln).Item("MinMax"))
+                newRow("MinMax") = ChgDBItemToString(paramDT.Rows(icoln).Item("MinMax"))
 
-                newRow("Formula") = ChgDBItemToShort(xlsDT.Rows(icoln).Item("Formula"))
-                newRow("BGColor") = ChgDBItemToString(xlsDT.Rows(icoln).Item("BGColor"))
-                newRow("Recalculation") = ChgDBItemToShort(xlsDT.Rows(icoln).Item("Recalculation"))
+                newRow("Formula") = ChgDBItemToShort(paramDT.Rows(icoln).Item("Formula"))
+                newRow("BGColor") = ChgDBItemToString(paramDT.Rows(icoln).Item("BGColor"))
+                newRow("Recalculation") = ChgDBItemToShort(paramDT.Rows(icoln).Item("Recalculation"))
 
                 m_dataTable.Rows.Add(newRow)
 

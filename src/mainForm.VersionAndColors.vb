@@ -209,13 +209,12 @@ Partial Public Class mainForm
     End Function
     Private Function ColorFormulaA() As Boolean
         ColorFormulaA = False
-        Dim lA1oP As Long = 0
-        Dim lA2oP As Long = 0
-        ' This reads ALM1 and ALM2, not A1oP and A2oP, despite the variable names. It gives False
-        ' when either equals 12.
-        If GetGridPCValueByAbbrName("ALM1", lA1oP) = False Then Exit Function
-        If GetGridPCValueByAbbrName("ALM2", lA2oP) = False Then Exit Function
-        If lA1oP = 12 Or lA2oP = 12 Then Exit Function
+        Dim lALM1 As Long = 0
+        Dim lALM2 As Long = 0
+        ' False when either ALM1 or ALM2 equals 12.
+        If GetGridPCValueByAbbrName("ALM1", lALM1) = False Then Exit Function
+        If GetGridPCValueByAbbrName("ALM2", lALM2) = False Then Exit Function
+        If lALM1 = 12 Or lALM2 = 12 Then Exit Function
         ColorFormulaA = True
     End Function
     Private Function ColorFormulaB() As Boolean
@@ -301,7 +300,7 @@ Partial Public Class mainForm
         Dim i As Integer
         Dim lPcValue As Long
         Dim dDBValue As Double
-        Dim sAbbrName As String
+        Dim sSV As String
         Dim mRow As Integer
         Try
 
@@ -345,11 +344,11 @@ Partial Public Class mainForm
 
                 End With
             Next i
-            sAbbrName = ""
+            sSV = ""
             ' Runs after the loop so that an SV outside Sv-L..Sv-H is shown in colour 3 even when
             ' it is unchanged.
-            GetGridValueByAbbrName("(SV)", sAbbrName)
-            If CompareSVByMinMax(sAbbrName) Then    'Check SV value by Min and Max value
+            GetGridValueByAbbrName("(SV)", sSV)
+            If CompareSVByMinMax(sSV) Then    'Check SV value by Min and Max value
                 mRow = CType(m_AbbrNameHashtable.Item("(SV)"), Integer)
                 With DataGridView1.Rows(mRow).Cells
                     .Item("Value").Style.ForeColor = m_CharColor(3)

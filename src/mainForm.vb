@@ -144,7 +144,7 @@ Partial Public Class mainForm
 
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub mainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Stays True for every handler called from here on, including the menu clicks, the upload
         ' and the resize, and is cleared only at the end of Load.
         m_LoadEventFlag = True

@@ -15,8 +15,8 @@ Namespace My
         Private Sub MyApplication_Startup(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs) Handles MyBase.Startup
             'get version data
             Dim asm As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly
-            Dim fvi As Version = asm.GetName.Version
-            CONSTVER += fvi.ToString.Substring(0, fvi.ToString.Length - 2)
+            Dim asmVersion As Version = asm.GetName.Version
+            CONSTVER += asmVersion.ToString.Substring(0, asmVersion.ToString.Length - 2)
 
             '设置的字体
             m_newFont = Settings.Font
