@@ -47,8 +47,6 @@ Public Class ModBusComm
         Dim j As Integer    'カウント用
         Dim crcCd As Long
         Try
-            Dim result As Boolean = False
-
             InfoText = ""
             StationNo = sendStationNo               '局番
             ' The converted address is both what gets sent and what recvFunctionCode10 expects
@@ -105,9 +103,7 @@ Public Class ModBusComm
             sendBufferString = sendBufferString.Replace("-", " ")
             LogWrite("Send:" & sendBufferString)
 
-            result = True
-
-            Return result
+            Return True
         Catch ex As Exception
             ' After the message box the function returns the default False.
             MsgBox(ex.Message)
@@ -123,8 +119,6 @@ Public Class ModBusComm
         Dim crcCD As UInt16
 
         Try
-            Dim result As Boolean = False
-
             InfoText = ""
             StationNo = sendStationNo               '局番
             Address = ChangeAdress(sendAddress)     'アドレス 
@@ -165,9 +159,7 @@ Public Class ModBusComm
             sendBufferString = sendBufferString.Replace("-", " ")
             LogWrite("Send:" & sendBufferString)
 
-            result = True
-
-            Return result
+            Return True
         Catch ex As System.Exception
             MsgBox(ex.Message)
         End Try

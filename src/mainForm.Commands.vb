@@ -5,7 +5,6 @@ Imports System.IO.File
 Imports System.IO.Ports
 Imports System.Text
 Imports System.Exception
-Imports DataTable
 Imports System.Windows.Forms
 
 #End Region
@@ -178,7 +177,6 @@ Partial Public Class mainForm
 
     Private Sub CSVSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveToolStripMenuItem.Click, CSVSave.Click
         Dim ex As Exception
-        Dim mflag As Boolean
         Try
 
             If MessageBox.Show(Others.GetXMLMessage("SaveConfirmMessage"), Text, MessageBoxButtons.YesNo) <> Windows.Forms.DialogResult.Yes Then
@@ -191,9 +189,7 @@ Partial Public Class mainForm
                 Exit Sub
             End If
 
-            mflag = SaveCSVAndText(1)
-
-            If mflag Then
+            If SaveCSVAndText(1) Then
                 MessageOutPut(Others.GetXMLMessage("saveMessage"), 10)
             End If
         Catch ex
@@ -256,7 +252,6 @@ Partial Public Class mainForm
     Private Function RcvData() As Boolean
         Dim DataLenFlag As Boolean
         Dim d_adress As UShort
-        Dim w As UShort
         Dim len As UShort
         Dim j As UShort
 
@@ -307,9 +302,8 @@ Partial Public Class mainForm
                     i = CUShort(i + 1)
                 Else
                     ' set transmit data
-                    w = 1
                     m_sendMBC.Init()
-                    m_sendMBC.createFunctionCode03_04(SlaveFuncCode.Func03, w, d_adress, len)
+                    m_sendMBC.createFunctionCode03_04(SlaveFuncCode.Func03, 1, d_adress, len)
 
                     ' The request must be exactly 8 bytes. Any other length ends the read with
                     ' False and no message.
@@ -384,9 +378,9 @@ Partial Public Class mainForm
                     ReDim Preserve m_sendMBC.recvBufferByte(rvd + i - 1)
                     ReDim mTempArray(i - 1)
                     ' copy message
-                    SerialPort1.Read(mTempArray, 0, CInt(i))
+                    SerialPort1.Read(mTempArray, 0, i)
                     mTempArray.CopyTo(m_sendMBC.recvBufferByte, rvd)
-                    rvd += CInt(i)
+                    rvd += i
                 End If
 
                 ' information end
@@ -522,12 +516,12 @@ Partial Public Class mainForm
 
             ' m_BKColor needs at least two Color entries and m_CharColor needs four. Anything else
             ' throws into the Catch.
-            ToolStripStatusBColor1.BackColor = CType(m_BKColor(0), System.Drawing.Color)
-            ToolStripStatusBColor2.BackColor = CType(m_BKColor(1), System.Drawing.Color)
-            CharToolStripStatusLabel1.ForeColor = CType(m_CharColor(0), System.Drawing.Color)
-            CharToolStripStatusLabel2.ForeColor = CType(m_CharColor(1), System.Drawing.Color)
-            CharToolStripStatusLabel3.ForeColor = CType(m_CharColor(2), System.Drawing.Color)
-            CharToolStripStatusLabel4.ForeColor = CType(m_CharColor(3), System.Drawing.Color)
+            ToolStripStatusBColor1.BackColor = m_BKColor(0)
+            ToolStripStatusBColor2.BackColor = m_BKColor(1)
+            CharToolStripStatusLabel1.ForeColor = m_CharColor(0)
+            CharToolStripStatusLabel2.ForeColor = m_CharColor(1)
+            CharToolStripStatusLabel3.ForeColor = m_CharColor(2)
+            CharToolStripStatusLabel4.ForeColor = m_CharColor(3)
 
         Catch ex
             MessageOutPut(ex.Message, E_MessageFlag.ErrorMessageStop)
@@ -699,16 +693,14 @@ Partial Public Class mainForm
     ''' </summary>
     Private Function GetGridValueByAdress(ByVal mAdress As UShort, ByRef mValue As Integer) As Boolean
         Dim index As UShort
-        Dim m As UShort
         Dim ex As Exception
 
         Try
             GetGridValueByAdress = True
             mValue = 0
 
-            m = mAdress
-            If (Not (m_AdressHashtable(m) Is Nothing)) Then
-                index = CUShort(m_AdressHashtable(m))
+            If (Not (m_AdressHashtable(mAdress) Is Nothing)) Then
+                index = CUShort(m_AdressHashtable(mAdress))
                 If index > DataGridView1.RowCount Then
                     GetGridValueByAdress = False
                     Exit Function
@@ -717,7 +709,7 @@ Partial Public Class mainForm
                 mValue = CInt(DataGridView1.Rows(index).Cells("PCValue").Value)
                 mValue = ChangeValueToMachine(CShort(mValue))
             Else
-                mValue = CInt(m_sendMBC.ReadWordData(m))
+                mValue = CInt(m_sendMBC.ReadWordData(mAdress))
 
             End If
         Catch ex
@@ -734,15 +726,13 @@ Partial Public Class mainForm
     ''' </summary>
     Private Function SetGridValueByAdress(ByVal mAdress As UShort, ByVal mValue As Integer) As Boolean
         Dim index As UShort
-        Dim m As UShort
         Dim combo As DataGridViewComboBoxCell
         Dim ex As Exception
 
         Try
             SetGridValueByAdress = True
-            m = mAdress
-            If (Not (m_AdressHashtable(m) Is Nothing)) Then
-                index = CUShort(m_AdressHashtable(m))
+            If (Not (m_AdressHashtable(mAdress) Is Nothing)) Then
+                index = CUShort(m_AdressHashtable(mAdress))
                 If index > DataGridView1.RowCount Then
                     SetGridValueByAdress = False
                     Exit Function
@@ -824,14 +814,12 @@ Partial Public Class mainForm
 
     Private Sub Report_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReportToolStripMenuItem.Click, Report.Click
         ' Unlike the parameter save, the report does not go through CheckItem.
-        Dim mflag As Boolean
         Dim ex As Exception
         Try
             If MessageBox.Show(Others.GetXMLMessage("ReportConfirmMessage"), Text, MessageBoxButtons.YesNo) <> Windows.Forms.DialogResult.Yes Then
                 Exit Sub
             End If
-            mflag = SaveCSVAndText(0)
-            If mflag Then
+            If SaveCSVAndText(0) Then
                 MessageOutPut(Others.GetXMLMessage("reportMessage"), 10)
             End If
 

@@ -25,13 +25,13 @@ Partial Public Class mainForm
                     .Item("Name").ValueType = Type.GetType("System.String")
                     .Item("Name").Value = m_dataTable.Rows(mRow).Item("Name")
                     'Cellの中の属性がComboBoxの場合
-                    If Not CStr(m_dataTable.Rows(mRow).Item("AttrString").ToString).Equals("") Then
+                    If Not m_dataTable.Rows(mRow).Item("AttrString").ToString.Equals("") Then
                         mComboBoxCell = New DataGridViewComboBoxCell
                         'プルダウン項目を表示するときComboBox形式になります
                         mComboBoxCell.DisplayStyleForCurrentCellOnly = True
                         'プルダウン項目の中で一番長い項目の文字数を設定する必要ありません
                         mComboBoxCell.DropDownWidth = 250
-                        mAttrString = CStr(m_dataTable.Rows(mRow).Item("AttrString").ToString)
+                        mAttrString = m_dataTable.Rows(mRow).Item("AttrString").ToString
                         mAttrStringArray = mAttrString.Split(",")
                         For i = 0 To (mAttrStringArray.Length - 1)
                             mComboBoxCell.Items.Add(mAttrStringArray(i))

@@ -323,10 +323,9 @@ Partial Public Class mainForm
 
 
         Try
-            Dim tempPcValue0 As Long
-            Me.GetGridPCValueByAbbrName("PvU", tempPcValue0)
-            Dim tempPcValue As Integer = CType(tempPcValue0, Integer)
-            If tempPcValue = 0 Then
+            Dim tPvUValue As Long
+            Me.GetGridPCValueByAbbrName("PvU", tPvUValue)
+            If tPvUValue = 0 Then
                 tMessage = GetXMLMessage("PvUName0")
             Else
                 tMessage = GetXMLMessage("PvUName1")
@@ -831,8 +830,6 @@ Partial Public Class mainForm
     ''' </summary>
     Private Function RcvVerSerial(ByVal funCode As Byte, ByVal sendStationNo As UInt16, ByVal sendAddress As UInt16, ByVal sendWordDatalen As UInt16) As Boolean
 
-        Dim tSendLen As Integer
-
         Try
 
             RcvVerSerial = False
@@ -846,11 +843,9 @@ Partial Public Class mainForm
             m_sendMBC.Init()
             m_sendMBC.createFunctionCode03_04(funCode, sendStationNo, sendAddress, sendWordDatalen)
 
-            tSendLen = m_sendMBC.sendBufferByte.Length
-
             ' A Modbus RTU read request for function 03 or 04 is always 8 bytes: station,
             ' function, two address bytes, two count bytes and a two-byte CRC.
-            If tSendLen <> 8 Then
+            If m_sendMBC.sendBufferByte.Length <> 8 Then
                 MessageOutPut(GetXMLMessage("errorDataLength"), E_MessageFlag.ErrorMessageStop)
                 Exit Function
             End If

@@ -71,40 +71,39 @@ Partial Public Class mainForm
     End Sub
 
     Private Sub mainForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        Dim oMB As My.MySettings = My.Settings   '设置数据
 
         ' Settings are saved only if the grid columns were created. If setup stopped early, the
         ' previous saved values stay as they were.
         If Not IsNothing(DataGridView1.Columns("AbbrName")) Then
-            oMB.SerialPort = cmbPortName.Text
-            oMB.CSVFileName = m_CSVFileName
-            oMB.ReportFileName = m_ReportFileName
+            My.Settings.SerialPort = cmbPortName.Text
+            My.Settings.CSVFileName = m_CSVFileName
+            My.Settings.ReportFileName = m_ReportFileName
 
             ' Minimized windows report sizes that are not the real layout, so widths and the form
             ' size are kept from the last saved values.
             If Me.WindowState <> FormWindowState.Minimized Then
-                oMB.gridC0 = DataGridView1.Columns("AbbrName").Width
-                oMB.gridC1 = DataGridView1.Columns("Name").Width
-                oMB.gridC2 = DataGridView1.Columns("Value").Width
-                oMB.gridC3 = DataGridView1.Columns("Unit").Width
-                oMB.gridC4 = DataGridView1.Columns("Range").Width
+                My.Settings.gridC0 = DataGridView1.Columns("AbbrName").Width
+                My.Settings.gridC1 = DataGridView1.Columns("Name").Width
+                My.Settings.gridC2 = DataGridView1.Columns("Value").Width
+                My.Settings.gridC3 = DataGridView1.Columns("Unit").Width
+                My.Settings.gridC4 = DataGridView1.Columns("Range").Width
                 If VisibleToolStripMenuItem1.Checked Then
-                    oMB.gridC5 = DataGridView1.Columns("Discription").Width
+                    My.Settings.gridC5 = DataGridView1.Columns("Discription").Width
                 Else
-                    oMB.gridC5 = CInt(gridColumnWidth(5))
+                    My.Settings.gridC5 = CInt(gridColumnWidth(5))
                 End If
 
-                oMB.formW = Me.Width
-                oMB.formH = Me.Height
+                My.Settings.formW = Me.Width
+                My.Settings.formH = Me.Height
             End If
-            oMB.VisibleToolStripMenuItem1 = VisibleToolStripMenuItem1.Checked
-            oMB.VisibleToolStripMenuItem2 = VisibleToolStripMenuItem2.Checked
+            My.Settings.VisibleToolStripMenuItem1 = VisibleToolStripMenuItem1.Checked
+            My.Settings.VisibleToolStripMenuItem2 = VisibleToolStripMenuItem2.Checked
 
-            oMB.PILCToolStripStatusLabel = PILCToolStripStatusLabel.Text
-            oMB.SerNoToolStripStatusLabel = SerNoToolStripStatusLabel.Text
-            oMB.VerToolStripStatusLabel = VerToolStripStatusLabel.Text
+            My.Settings.PILCToolStripStatusLabel = PILCToolStripStatusLabel.Text
+            My.Settings.SerNoToolStripStatusLabel = SerNoToolStripStatusLabel.Text
+            My.Settings.VerToolStripStatusLabel = VerToolStripStatusLabel.Text
 
-            oMB.Save()
+            My.Settings.Save()
         End If
 
         If SerialPort1.IsOpen Then
@@ -394,7 +393,7 @@ Partial Public Class mainForm
     End Function
     Private Sub InitdataGridTable(ByVal mLanguages As String)
         Dim icoln As Integer
-        Dim mGridPath As Object
+        Dim mGridPath As String
         Dim langDataSet, paramDataSet As New DataSet
         Dim langDT As DataTable
         Dim paramDT As DataTable

@@ -1,6 +1,5 @@
 Imports PXELoader.ModBusComm
 Imports PXELoader.Others
-Imports PXELoader.XMLUtility
 
 
 Partial Public Class mainForm
