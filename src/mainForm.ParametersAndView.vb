@@ -638,7 +638,7 @@ Partial Public Class mainForm
         Dim tWidth As Int32
         Dim tcontrol As Control = DirectCast(sender, Control)
 
-        Dim tcurrentWindowSize As Double
+        Dim tStoredWidth As Double
 
         If tcontrol.Size.Height = tcontrol.Size.Width Then Exit Sub
 
@@ -649,19 +649,19 @@ Partial Public Class mainForm
         tWidth = SplitContainer1.Panel2.Width - dataSplitterDistance1
         If IsNothing(DataGridView1.Columns("AbbrName")) Then Exit Sub
 
-        tcurrentWindowSize = 0
+        tStoredWidth = 0
 
         ' Sums the stored widths. The description column (index 5) counts only while it is shown.
         For i As Integer = 0 To gridColumnWidth.Length - 1
             If i = 5 And VisibleToolStripMenuItem1.Checked = False Then Exit For
-            tcurrentWindowSize += gridColumnWidth(i)
+            tStoredWidth += gridColumnWidth(i)
         Next
         tTotalWidth = tWidth - DataGridView1.RowHeadersWidth - dataSplitterDistance2
 
         ' Every stored width is scaled by the same ratio. Example: stored total 600 and new space
         ' 900 give ratio 1.5, so a width of 100 becomes 150. Rounded widths are written back, so
         ' rounding builds up over repeated resizes.
-        tRatio = tTotalWidth / tcurrentWindowSize
+        tRatio = tTotalWidth / tStoredWidth
 
         With DataGridView1.Columns("AbbrName")
             ' Math.Round rounds half to even, so 12.5 becomes 12.
